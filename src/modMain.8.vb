@@ -1,0 +1,216 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.IO
+Imports BrilaLio.ZENRATORImaging
+Imports System.Drawing.Imaging
+Imports ConversionStorage.Domain
+
+Imports System.Deployment.Application
+
+Partial Module modMain
+    ''' <summary>
+    ''' Copies or moves each document's TIFF into the resource Images folder under
+    ''' department\year\month\day and registers every page. Multi-page files are split into one file
+    ''' per page.
+    ''' </summary>
+    Sub ProcessBDImages(datareader As Object, sqlConnectuin As SqlClient.SqlConnection, commandDestination As SqlClient.SqlCommand, srcFolder As String, destFolder As String, cpmv As GlobalMethods.CopyOrMoveImage, logs As List(Of ConversionLog))
+        Dim cpmvImages As GlobalMethods.CopyOrMoveImage
+        Dim RecordDate As Date
+        Dim iPgCount As Integer
+        Dim img As List(Of ConversionStorage.Domain.Image)
+        Dim deptname As String
+        Dim st As String
+        Dim DESTINATION As String
+        Dim sqlCmd As New SqlClient.SqlCommand
+        Dim sSQL As String
+        Dim sDocIDs() As String = Nothing
+
+        sqlCmd.Connection = sqlConnectuin
+
+        DESTINATION = frmMain.txtSrcImages.Text & String.Empty
+        Dim iEndsWithSlashIndex As Integer
+
+        ' An empty path gets no separator, so a later path stays relative. Otherwise "C:\img"
+        ' becomes "C:\img\" and a trailing slash is never doubled.
+        If String.IsNullOrEmpty(DESTINATION) OrElse DESTINATION.EndsWith("\") Then
+            iEndsWithSlashIndex = 0
+        Else
+            iEndsWithSlashIndex = 1
+        End If
+
+        Dim ImportPgName As String
+        Dim imgFN As String
+        Dim iPageCount As Integer
+        Dim sSourceFolder As String
+        Dim oTiff As ZENRATORImaging.TIFFUtility
+        Dim iFrameCount As Integer
+        Dim bmpTemp As Bitmap
+        Dim sRelFilepath As String
+        Dim iTmpPg As Integer
+        Dim img2 As BrilaLio.ImagesValidator
+        Dim img1 As ConversionStorage.Domain.Image
+        Dim sPgFileName As String
+        Dim sSingleRelFilepath As String
+        Dim img11 As BrilaLio.ImagesValidator
+        Dim img22 As ConversionStorage.Domain.Image
+        Dim sSinglePgFileName As String
+
+        If iEndsWithSlashIndex <> 0 Then DESTINATION = DESTINATION & "\"
+
+        If frmMain.radMove.Checked Then
+            cpmvImages = GlobalMethods.CopyOrMoveImage.Move
+        ElseIf frmMain.radCopySkip.Checked Then
+            cpmvImages = GlobalMethods.CopyOrMoveImage.CopySkip
+        Else
+            cpmvImages = GlobalMethods.CopyOrMoveImage.CopyOverwrite
+        End If
+
+        sSQL = "SELECT OptionValue FROM Options WHERE OptionKey = 'resource_path'"
+        sqlCmd.CommandText = sSQL
+        st = sqlCmd.ExecuteScalar & "\Images\"
+
+        sSQL = "SELECT DepartmentID FROM Documents WHERE DocID = 0"
+        sqlCmd.CommandText = sSQL
+
+        img = New List(Of ConversionStorage.Domain.Image)
+
+        ' Val turns an empty or non-numeric result into 0. The number is the DepartmentID passed
+        ' to GetDeptName.
+        iPgCount = CInt(Val(sqlCmd.ExecuteScalar & ""))
+
+        deptname = GlobalMethods.GetDeptName(sqlConnectuin, iPgCount)
+        RecordDate = GlobalMethods.GetRecordDate(sqlConnectuin, 0)
+        ' In the Format pattern "\\" is a literal backslash, giving folders of department, year,
+        ' month abbreviation and day.
+        ImportPgName = deptname & "\" & Format(RecordDate, "yyyy\\MMM\\dd")
+
+        For Each sDocID In sDocIDs    'for each file copy the corresponding image(s) and import it for the preprocessor
+
+            imgFN = sDocID
+            iPageCount = GlobalMethods.GetDocPages(sqlConnectuin, 0)
+            imgFN = imgFN & ".TIF"
+            ' New pages number on from the pages already stored, starting at the count plus one.
+            iPageCount = iPageCount + 1
+            oTiff = New ZENRATORImaging.TIFFUtility
+
+            sSourceFolder = DESTINATION & srcFolder & "\"
+
+            If File.Exists(sSourceFolder & imgFN) Then
+                bmpTemp = Bitmap.FromFile(DESTINATION & srcFolder & "\" & imgFN)
+                iFrameCount = bmpTemp.GetFrameCount(FrameDimension.Page)
+
+                If iFrameCount > 1 Then
+                    oTiff.SplitMultiPageTiff(sSourceFolder & imgFN, srcFolder, iPageCount, sSourceFolder)
+                    ' One number per frame. With 2 stored pages and 3 frames, pages 3, 4 and 5 are
+                    ' registered.
+                    For iTmpPg = iPageCount To iPageCount + (iFrameCount - 1)
+                        ' Keeps the text after the first backslash, so "Vol1\Book2" gives "Book2".
+                        ' Without a backslash IndexOf is -1 and the whole string is kept.
+                        sRelFilepath = srcFolder.Substring(srcFolder.IndexOf("\") + 1, srcFolder.Length - (srcFolder.IndexOf("\") + 1))
+                        ' Four-digit padding gives "Book2-0003.tif". Numbers above 9999 just grow
+                        ' wider.
+                        sPgFileName = sRelFilepath & "-" & iTmpPg.ToString.PadLeft(4, "0") & ".tif"
+                        img2 = New BrilaLio.ImagesValidator
+                        img2.setDocID(1)
+                        img2.setPageNumber(iTmpPg)
+                        img2.setFileName(sPgFileName)
+                        img2.setRelativePath(ImportPgName)
+                        img1 = New ConversionStorage.Domain.Image
+
+                        img1 = img2.Validate()
+                        ' Split page files are always moved, whatever copy or move option is
+                        ' chosen. Missing pages are skipped.
+                        If File.Exists(sSourceFolder & sPgFileName) Then SetAndMoveImages(img1, sSourceFolder & sPgFileName, st & ImportPgName, sqlConnectuin, GlobalMethods.CopyOrMoveImage.Move)
+                    Next
+                Else
+                    sSingleRelFilepath = srcFolder.Substring(srcFolder.IndexOf("\") + 1, srcFolder.Length - (srcFolder.IndexOf("\") + 1))
+                    sSinglePgFileName = sSingleRelFilepath & "-" & iPageCount.ToString.PadLeft(4, "0") & ".tif"
+                    img11 = New BrilaLio.ImagesValidator
+                    img11.setDocID(1)
+                    img11.setPageNumber(iPageCount)
+                    img11.setFileName(sSinglePgFileName)
+                    img11.setRelativePath(ImportPgName)
+                    img22 = New ConversionStorage.Domain.Image
+
+                    img22 = img11.Validate()
+
+                    ' A single-frame file keeps its original name on disk and follows the chosen
+                    ' copy or move option.
+                    SetAndMoveImages(img22, sSourceFolder & imgFN, st & ImportPgName, sqlConnectuin, cpmvImages)
+
+                End If
+
+            End If
+        Next
+
+    End Sub
+
+
+    ''' <summary>
+    ''' Reads every row of brandsTable through OleDb or ODBC and hands each row to
+    ''' ProcessMarksNBrands.
+    ''' </summary>
+    Sub ConvertMarksNBrands(conSrc As Object, sqlDestConnection As SqlClient.SqlConnection)
+        Dim sqlDestCMD As SqlClient.SqlCommand
+        Dim sqlCommand As Object
+        Dim count As Integer
+        Dim adoAdapter As Object
+        Dim datasetSRC As New DataTable
+        sqlDestCMD = New SqlClient.SqlCommand
+        Dim logs As List(Of ConversionLog)
+        Dim sTableName As String = String.Empty
+        logs = New List(Of ConversionLog)
+        Dim sSelect As String
+        Dim st As Status
+        Dim RowsCount As Integer
+        Dim oleReader As OleDb.OleDbDataReader
+        Dim odbcReader As Odbc.OdbcDataReader
+
+        If frmMain.radDb.Checked = True Then
+            sqlCommand = New OleDb.OleDbCommand
+            adoAdapter = New OleDb.OleDbDataAdapter
+        Else
+            sqlCommand = New Odbc.OdbcCommand
+            adoAdapter = New Odbc.OdbcDataAdapter
+        End If
+
+        sTableName = brandsTable
+
+        sqlCommand.Connection = conSrc
+        sqlDestCMD.Connection = sqlDestConnection
+        count = 0
+        RowsCount = 0
+        sSelect = "SELECT * FROM " & sTableName
+
+        sqlCommand.CommandText = sSelect
+
+        adoAdapter.SelectCommand = sqlCommand
+        ' The table is filled only to count rows for the Status total. The same query then runs
+        ' again as a reader.
+        adoAdapter.Fill(datasetSRC)
+        RowsCount = datasetSRC.Rows.Count
+        st = New Status(RowsCount)
+
+        If frmMain.radDb.Checked = True Then
+            oleReader = sqlCommand.executeReader()
+            While oleReader.Read
+                st.incrementCount()
+                ' The OleDb path passes no log list. Only the ODBC path collects logs.
+                ProcessMarksNBrands(oleReader, sqlDestConnection, st, Nothing)
+            End While
+            oleReader.Close()
+        Else
+            odbcReader = sqlCommand.executeReader()
+            While odbcReader.Read
+                st.incrementCount()
+                ProcessMarksNBrands(odbcReader, sqlDestConnection, st, logs)
+            End While
+            odbcReader.Close()
+        End If
+
+        sqlCommand.Dispose()
+        sqlDestCMD.Dispose()
+    End Sub
+
+End Module
