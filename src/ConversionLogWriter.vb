@@ -169,8 +169,15 @@ Public Class ConversionLogWriter
         Return LogEntry
     End Function
 
+    ''' <summary>
+    ''' The entry above with no exception: the value loaded instead and the source data.
+    ''' </summary>
+    Public Shared Function CreateLogEntry(ByVal template As ConversionLog, ByVal Comment As String, ByVal _defaultLoadValue As String, ByVal _currentData As String, ByVal _eventType As EventType) As ConversionLog
+        Return CreateLogEntry(template, Comment, Nothing, _defaultLoadValue, _currentData, _eventType)
+    End Function
+
     Public Shared Sub logErrorMessages(ByVal fieldname As String, ByVal Type As String, ByVal comment As String, ByVal exception As String, _
-        ByVal sourceValue As String, ByVal newValue As String, ByVal logs As List(Of ConversionLog), ByVal logTemplate As ConversionLog)
+        ByVal sourceValue As String, Optional ByVal newValue As String = "", Optional ByVal logs As List(Of ConversionLog) = Nothing, Optional ByVal logTemplate As ConversionLog = Nothing)
 
         Dim _ConvTXErrs As List(Of ConversionLog) = logs
         Dim _ConvTXErr As New ConversionLog

@@ -46,10 +46,12 @@ Partial Public Module GlobalMethods
     ''' One connection is shared by every caller of SharedConnection. Callers should not dispose it,
     ''' or the next access has no usable object to reopen.
     ''' </summary>
-    Private _sharedConnection As New OleDb.OleDbConnection
+    Private _sharedConnection As OleDb.OleDbConnection
 
     Public ReadOnly Property SharedConnection As OleDb.OleDbConnection
         Get
+            ' Created on first use: Mono has no OLE DB, and a module field would fail every caller.
+            If _sharedConnection Is Nothing Then _sharedConnection = New OleDb.OleDbConnection
             ' The connection string is only rebuilt while the connection is not open, because
             ' ADO.NET refuses a new ConnectionString on an open connection. If the server or
             ' database box was empty, the earlier string is kept.

@@ -52,7 +52,6 @@ Partial Public Class frmMain
         ' The ODBC text driver treats the folder given in dbq as the database and each text file
         ' in it as a table. The driver name must match the installed driver name exactly.
         oOdbcConnection.ConnectionString = "Driver={Microsoft Text-Treiber (*.txt; *.csv)};dbq=" & sSourceFiles
-        oOleDbConnection = New OleDbConnection()
         sOleConnectString = "Provider=SQLOLEDB.1;Persist Security Info=False;Integrated Security=SSPI;Initial Catalog=[database];Data Source=[server];"
 
         'Building our ConversionKey Lookup table if it doesn't already exist.

@@ -94,7 +94,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub txtDestDatabase_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtDestDatabase_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDestDatabase.Leave
         Try
         Catch ex As Exception
 
@@ -106,7 +106,7 @@ Partial Public Class frmMain
     ''' The source image folder is filled only when the dialog is confirmed; cancelling keeps the
     ''' current text.
     ''' </summary>
-    Private Sub btnImageBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnImageBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnImageBrowse.Click
         If dlgFolder.ShowDialog() = DialogResult.OK Then
             txtSrcImages.Text = dlgFolder.SelectedPath
         End If
@@ -269,14 +269,14 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
         Me.Close()
     End Sub
 
     ''' <summary>
     ''' Both Save Server Settings menu items call the same SaveSettings.
     ''' </summary>
-    Private Sub SaveServerSettingsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SaveServerSettingsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveServerSettingsToolStripMenuItem.Click
         SaveSettings()
     End Sub
 
@@ -285,7 +285,7 @@ Partial Public Class frmMain
     ''' Windows authentication and closing it at once; any exception from Open or Close counts as
     ''' failure, and the result is reported only in a message box.
     ''' </summary>
-    Private Sub CheckSourceToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckSourceToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckSourceToolStripMenuItem.Click
 
         ' Starts as False, so the success message appears only when nothing threw.
         Dim err As Boolean
@@ -318,7 +318,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Same test for the destination, using SqlClient and the destination text boxes.
     ''' </summary>
-    Private Sub CheckDestinationToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckDestinationToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckDestinationToolStripMenuItem.Click
         Dim err As Boolean
         Dim server$, database$, constr$
         Dim con As SqlConnection
@@ -349,7 +349,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Both this item and the Balancing Report item run the conversion balancing report.
     ''' </summary>
-    Private Sub ReportsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ReportsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReportsToolStripMenuItem.Click
         CreateConversionReport()
     End Sub
 
@@ -361,7 +361,7 @@ Partial Public Class frmMain
     ''' Opens the log viewer modally for the destination server and database; Using disposes the
     ''' form once the dialog closes.
     ''' </summary>
-    Private Sub ViewConversionLogToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ViewConversionLogToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewConversionLogToolStripMenuItem.Click
         Using f As New Conversions.frmLog
             f.ServerName = txtDestSql.Text
             f.DatabaseName = txtDestDatabase.Text
@@ -369,11 +369,11 @@ Partial Public Class frmMain
         End Using
     End Sub
 
-    Private Sub txtDate_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtDate_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDate.Leave
         txtDate.Text = AutoFormatDate(txtDate.Text)
     End Sub
 
-    Private Sub txtDate_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtDate_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDate.TextChanged
 
     End Sub
 
@@ -381,7 +381,7 @@ Partial Public Class frmMain
     ''' Unlike the other log menu item, this one also hands the viewer
     ''' GlobalMethods.SharedConnection.
     ''' </summary>
-    Private Sub ViewConversionLogToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ViewConversionLogToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewConversionLogToolStripMenuItem1.Click
         Dim f As New Conversions.frmLog
         f.ServerName = txtDestSql.Text
         f.DatabaseName = txtDestDatabase.Text
@@ -392,7 +392,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Same source connection test as CheckSourceToolStripMenuItem_Click, for a second menu item.
     ''' </summary>
-    Private Sub CheckSourceToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckSourceToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckSourceToolStripMenuItem1.Click
         Dim err As Boolean
         Dim server$, database$, constr$
         Dim con As OleDb.OleDbConnection
@@ -424,7 +424,7 @@ Partial Public Class frmMain
     ''' Same destination connection test as CheckDestinationToolStripMenuItem_Click, for a second
     ''' menu item.
     ''' </summary>
-    Private Sub CheckDestinationToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckDestinationToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckDestinationToolStripMenuItem1.Click
         Dim err As Boolean
         Dim server$, database$, constr$
         Dim con As SqlConnection
@@ -452,19 +452,19 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub SaveServerSettingsToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SaveServerSettingsToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveServerSettingsToolStripMenuItem1.Click
         SaveSettings()
     End Sub
 
-    Private Sub BalancingReportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BalancingReportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BalancingReportToolStripMenuItem.Click
         CreateConversionReport()
     End Sub
 
-    Private Sub ExitToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ExitToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem1.Click
         Me.Close()
     End Sub
 
-    Private Sub btnFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFile.Click
         If dlgFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' SafeFileName drops the folder, so txtDataFile receives only the name and extension.
             txtDataFile.Text = dlgFile.SafeFileName
@@ -474,7 +474,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Sets the folder that the reports are written to.
     ''' </summary>
-    Private Sub btnLog_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnLog_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLog.Click
         If dlgFolder.ShowDialog = Windows.Forms.DialogResult.OK Then
             txtLogFolder.Text = dlgFolder.SelectedPath
         End If
@@ -483,7 +483,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Sets the destination image folder; cancelling leaves the current value.
     ''' </summary>
-    Private Sub btnDestImage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnDestImage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDestImage.Click
         If dlgFolder.ShowDialog = Windows.Forms.DialogResult.OK Then
             txtDestImages.Text = dlgFolder.SelectedPath
         End If
@@ -493,22 +493,22 @@ Partial Public Class frmMain
     ''' Each report menu item calls a Create method that opens and closes its own destination
     ''' connection.
     ''' </summary>
-    Private Sub DocCountReportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DocCountReportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DocCountReportToolStripMenuItem.Click
         CreateDocCountReport()
     End Sub
 
-    Private Sub MarriageLicenseReportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MarriageLicenseReportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MarriageLicenseReportToolStripMenuItem.Click
         CreateMarriageLicenseReport()
     End Sub
 
-    Private Sub TitlesReportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TitlesReportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TitlesReportToolStripMenuItem.Click
         CreateTitlesReport()
     End Sub
 
     ''' <summary>
     ''' Lists the destination documents that have no images.
     ''' </summary>
-    Private Sub miDocsWithoutImages_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub miDocsWithoutImages_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miDocsWithoutImages.Click
         FindDocsWithoutImages()
     End Sub
 
@@ -516,16 +516,16 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub TabPage2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TabPage2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabPage2.Click
 
     End Sub
 
-    Private Sub Label8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Label8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Label8.Click
 
     End Sub
 
 
-    Private Sub chkSearch_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkSearch_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkSearch.CheckedChanged
 
     End Sub
 End Class

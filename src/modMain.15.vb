@@ -264,7 +264,7 @@ Partial Module modMain
             Dim num As String
 
             relatedDocValidator.setDocID(docNum)
-            relatedDocValidator.setDocument(docNum)
+            relatedDocValidator.setDocID(docNum)
             num = GlobalMethods.GetDataField(dataReader, relatedDocNumField)
             year = GlobalMethods.GetDataField(dataReader, relatedDocYearField)
             If Not String.IsNullOrWhiteSpace(year) Then

@@ -463,7 +463,7 @@ Partial Module modMain
                     ' Flushing keeps this entry on disk even if loading the image below throws.
                     mLogFileStreamWriter.Flush()
 
-                    Dim b As Bitmap = Image.FromFile(sFromFile)
+                    Dim b As Bitmap = System.Drawing.Image.FromFile(sFromFile)
                     totalImages = b.GetFrameCount(FrameDimension.Page)
                     ' The bitmap is disposed right after the page count is read so the file is no
                     ' longer held open when it is split, moved or copied below.

@@ -46,7 +46,7 @@ Partial Module modMain
             docImageFolder += "\"
         End If
 
-        Dim destinationPath As String, processImages As Boolean, copyMoveType As CopyOrMoveImage
+        Dim destinationPath As String, copyMoveType As CopyOrMoveImage
 
         If frmMain.radMove.Checked Then
             copyMoveType = CopyOrMoveImage.Move

@@ -9,7 +9,6 @@ Imports System.IO
 Imports GlobalMethods
 Imports System.Drawing.Image
 
-Imports System.Drawing.Image.GetThumbnailImageAbort
 
 Partial Module modMain
     ''' <summary>

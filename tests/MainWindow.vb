@@ -21,4 +21,28 @@ Module MainWindow
         Application.DoEvents()
     End Sub
 
+    ''' <summary>
+    ''' Points the main window at a new destination database, the source folder and a new log
+    ''' folder, ticks the sections and presses Convert; the boxes are unticked again after.
+    ''' Returns the database.
+    ''' </summary>
+    Function Convert(ByVal sourceFolder As String, ParamArray sections() As CheckBox) As String
+        Dim form = Open()
+        form.txtDestSql.Text = Destination.Server
+        form.txtDestDatabase.Text = Destination.NewDatabase()
+        form.txtSrcFiles.Text = sourceFolder
+        form.txtLogFolder.Text = Destination.NewFolder()
+        Try
+            For Each box In sections
+                box.Checked = True
+            Next
+            form.btnConvert.PerformClick()
+        Finally
+            For Each box In sections
+                box.Checked = False
+            Next
+        End Try
+        Return form.txtDestDatabase.Text
+    End Function
+
 End Module
