@@ -146,7 +146,7 @@ Partial Module modMain
             'DocDate
             fieldId = "DocDate"
             docValidator.setDocumentDate(GlobalMethods.GetDataFieldAsDate(dataReader, documentDateField, logsList, conversionLog, DATE_FORMAT), logsList, conversionLog)
-            docValidator.setValidatedDate(GlobalMethods.GetDataFieldAsDate(dataReader, returnDateField, logsList, conversionLog), logsList, conversionLog)
+            docValidator.setValidatedDate(GlobalMethods.GetDataFieldAsDate(dataReader, validatedDateField, logsList, conversionLog), logsList, conversionLog)
             'Received from
             docValidator.setReceivedFrom(GlobalMethods.GetDataField(dataReader, receiveFromField), logsList, conversionLog)
             'Return date
