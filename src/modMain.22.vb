@@ -355,7 +355,7 @@ Partial Module modMain
         If String.IsNullOrEmpty(sourceFolder) OrElse sourceFolder.EndsWith("\") Then
 
         Else
-            sourceFolder += "\"
+            sourceFolder += "/"
         End If
 
         ' The destination must end with a backslash because ForEachFileAndFolder appends the
@@ -470,7 +470,7 @@ Partial Module modMain
                     b.Dispose()
 
                     ' Strips folder and extension: C:\src\a\doc12.tif gives doc12.
-                    Dim fileNam As String = sFromFile.Substring(sFromFile.LastIndexOf("\") + 1)
+                    Dim fileNam As String = sFromFile.Substring(sFromFile.LastIndexOfAny("\/") + 1)
                     fileNam = fileNam.Substring(0, fileNam.LastIndexOf("."))
 
                     ' split images here if necessary

@@ -77,7 +77,7 @@ Public Class TIFFUtility
         Dim encParams As New EncoderParameters(1)
 
         If Not destinationPath.EndsWith("\") Then
-            destinationPath &= "\"
+            destinationPath &= "/"
         End If
 
         For Each codec In ImageCodecInfo.GetImageEncoders()
@@ -102,7 +102,7 @@ Public Class TIFFUtility
                     targetFile = docNumber & "_" & i.ToString.PadLeft(4, "0"c) & ".tif"
 
                     bmpImage.SelectActiveFrame(FrameDimension.Page, i - 1)
-                    bmpImage.Save(destinationPath & targetFile, enc, encParams)
+                    bmpImage.Clone(New Rectangle(0, 0, bmpImage.Width, bmpImage.Height), bmpImage.PixelFormat).Save(destinationPath & targetFile, enc, encParams)
                 Next
                 bmpImage.Dispose()
             End If
