@@ -1,3 +1,4 @@
+Imports System.Data.SqlClient
 Imports System.Drawing
 Imports System.IO
 
@@ -38,5 +39,70 @@ Public Class ImagesTests
         Assert.Equal({"Splitting Images/Start Section", "Finished Splitting Images/End Section"},
                      Query(database, "SELECT Comment, Type FROM ConversionLog WHERE ConversionSection = 'SplitImages' ORDER BY LogId").Rows.Cast(Of DataRow).Select(Function(r) r(0) & "/" & r(1)))
     End Sub
+    <Fact>
+    Public Sub ConvertImagesCopiesEachDocumentsPagesAndStoresTheirImagesRows()
+        Dim form = Open()
+        Dim images = NewFolder(), resources = NewFolder()
+        Dim database = ConvertImages(form, images, resources, form.radCopy)
+
+        Assert.Equal("Conversion complete!", form.lblStatus.Text)
+        ' 2020-0001 by its ImageKey D1 (both D1_ pages), 2020-0002 by volume 12, pages 345 and 346.
+        Assert.Equal({"1 1 2020-0001_0001.tif OPR\2020\Jan\05", "1 2 2020-0001_0002.tif OPR\2020\Jan\05",
+                      "2 1 2020-0002_0001.tif OPR\2021\Feb\07", "2 2 2020-0002_0002.tif OPR\2021\Feb\07"},
+                     Query(database, "SELECT DocID, PageNumber, FileName, RelativePath FROM Images ORDER BY DocID, PageNumber").Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray)))
+        Assert.True(File.Exists(Path.Combine(resources, "Images", "OPR", "2021", "Feb", "07", "2020-0002_0002.tif")))
+        Assert.True(File.Exists(Path.Combine(images, "CC", "OPRS", "0012", "00120346_0001.tif")))
+        Assert.Contains("No Image File Name (ImageKey) for Doc#: 2020-0002 Linking by Vol/Page Book/Vol/Page: /0012/0345",
+                        File.ReadAllText(Path.Combine(form.txtLogFolder.Text, "ConversionLog.txt")))
+        Assert.Equal({"Converting Images/Start Section", "Finished Converting Images/End Section"},
+                     Query(database, "SELECT Comment, Type FROM ConversionLog WHERE ConversionSection = 'Images' ORDER BY LogId").Rows.Cast(Of DataRow).Select(Function(r) r(0) & "/" & r(1)))
+    End Sub
+
+    <Fact>
+    Public Sub ConvertImagesSkipsAnImageFileAlreadyThereOnlyWhenToldAndMovesWhenTold()
+        Dim form = Open()
+        Dim images = NewFolder(), resources = NewFolder()
+        Dim existing = Path.Combine(resources, "Images", "OPR", "2020", "Jan", "05", "2020-0001_0001.tif")
+        Directory.CreateDirectory(Path.GetDirectoryName(existing))
+        File.WriteAllText(existing, "old")
+        Dim database = ConvertImages(form, images, resources, form.radCopySkip)
+        Assert.Equal("old", File.ReadAllText(existing))
+        Assert.Contains("2020-0001_0001.tif image file already exists", File.ReadAllText(Path.Combine(form.txtLogFolder.Text, "ConversionLog.txt")))
+        Assert.Equal(4, Query(database, "SELECT * FROM Images").Rows.Count)
+
+        images = NewFolder()
+        ConvertImages(form, images, NewFolder(), form.radMove)
+        Assert.Empty(Directory.GetFiles(images, "*.tif", SearchOption.AllDirectories))
+    End Sub
+
+    ''' <summary>
+    ''' Converts the documents of tests/data/images, points resource_path at resources, lays the
+    ''' image files out under images\CC\OPRS and runs Convert Images alone with the given choice.
+    ''' </summary>
+    Private Function ConvertImages(form As BrilaLio.frmMain, images As String, resources As String, choice As Windows.Forms.RadioButton) As String
+        Dim database = Convert(DataFolder("images"), form.chkDocs)
+        Using connection As New SqlConnection($"Data Source={Server};Initial Catalog={database};Integrated Security=SSPI;"),
+              command As New SqlCommand("UPDATE Options SET OptionValue = @path WHERE OptionKey = 'resource_path'", connection)
+            command.Parameters.AddWithValue("@path", resources)
+            connection.Open()
+            command.ExecuteNonQuery()
+        End Using
+        For Each file In {"2020-0001/D1_0001.tif", "2020-0001/D1_0002.tif", "0012/00120345_0001.tif", "0012/00120346_0001.tif"}
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(images, "CC", "OPRS", file)))
+            IO.File.Copy(Path.Combine(DataFolder("images"), "two.tif"), Path.Combine(images, "CC", "OPRS", file))
+        Next
+        Dim saved = form.txtDestImages.Text
+        form.txtDestImages.Text = images
+        choice.Checked = True
+        form.chkImages.Checked = True
+        Try
+            form.btnConvert.PerformClick()
+        Finally
+            form.chkImages.Checked = False
+            form.radCopy.Checked = True
+            form.txtDestImages.Text = saved
+        End Try
+        Return database
+    End Function
 
 End Class
