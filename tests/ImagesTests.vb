@@ -39,6 +39,7 @@ Public Class ImagesTests
         Assert.Equal({"Splitting Images/Start Section", "Finished Splitting Images/End Section"},
                      Query(database, "SELECT Comment, Type FROM ConversionLog WHERE ConversionSection = 'SplitImages' ORDER BY LogId").Rows.Cast(Of DataRow).Select(Function(r) r(0) & "/" & r(1)))
     End Sub
+
     <Fact>
     Public Sub ConvertImagesCopiesEachDocumentsPagesAndStoresTheirImagesRows()
         Dim form = Open()
