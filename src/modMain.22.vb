@@ -426,7 +426,7 @@ Partial Module modMain
 
             Dim sCurrentBranch As String = ""
             If sSourceFolder <> folderBeingProcessed Then
-                ' sSourceFolder ends with a backslash, so this yields the path relative to the
+                ' sSourceFolder ends with a separator, so this yields the path relative to the
                 ' root: C:\src\ and C:\src\a\b give a\b. The root itself gives an empty branch.
                 sCurrentBranch = folderBeingProcessed.Substring(Len(sSourceFolder))
             End If
