@@ -83,7 +83,6 @@ Partial Module modMain
 
         '' Fire up the Reader Object to read all the records.
         drMilitaryDischarge = cmdSource.executeReader()
-        drMilitaryDischarge.Read()
         ' Cancel is checked only between records, so the current record always finishes.
         While drMilitaryDischarge.Read() And Not frmMain.CheckBoxCancel.Checked
 

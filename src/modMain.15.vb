@@ -401,7 +401,6 @@ Partial Module modMain
 
         dataReader = conSrtSrc.executeReader()
 
-        dataReader.Read()
         While dataReader.Read() And Not frmMain.CheckBoxCancel.Checked
             status.incrementCount()
 
