@@ -100,9 +100,6 @@ Partial Module modMain
 
             End Try
 
-            ' The marriage validator gets the recorded date whether or not the field was empty.
-            marriageValidator.setRecordedDate(GlobalMethods.GetDataFieldAsDate(dataReader, marriageRecordedDateField, logsList, logEntry), logsList, logEntry)
-
             ' Handle recording document date
             docsValidator.setRecordingDateTime(NoRecordedDate, DEFAULT_DATE_TIME, logsList, logEntry)
 
@@ -282,10 +279,10 @@ Partial Module modMain
             End If
 
             errorField = "Main Marriage Validator"
-            ' Whatever this returns replaces marriageValidator. Values set on the earlier
-            ' instance, such as the license number and recorded date, reach Validate only if the
-            ' returned object carries them.
+            ' Whatever this returns replaces marriageValidator, so the recorded date is set on the
+            ' returned one, whether or not the field was empty.
             marriageValidator = ProcessMainMarriageValidator(dataReader, DocID, sqlDestConnection, logEntry, logsList)
+            marriageValidator.setRecordedDate(GlobalMethods.GetDataFieldAsDate(dataReader, marriageRecordedDateField, logsList, logEntry), logsList, logEntry)
 
             ' Made updates in the Document object if the recorded date flag gets called.
             ' That is, there is a date given to the function.
