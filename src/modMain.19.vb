@@ -53,7 +53,7 @@ Partial Module modMain
 
             ' The proof description is kept because it also drives the proof type choice further
             ' down.
-            sBrideProofDescription = GetDataField(dataReader, marriageParty2ProofDescriptionField)
+            sBrideProofDescription = GetDataField(dataReader, marriagePartyProofDescriptionField)
             brideValidator.setProofDescription(sBrideProofDescription, logsList, logTemplate)
 
             brideValidator.setTelephoneNumber(GetDataField(dataReader, marriagePartyTelephoneField), logsList, logTemplate)

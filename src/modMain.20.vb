@@ -111,7 +111,7 @@ Partial Module modMain
             marriagePartyValidator.setIsFirstMarriage(GetDataFieldAsBoolean(dataReader, marriageParty2IsFirstMarriageField, logsList, logTemplate), logsList, logTemplate)
             marriagePartyValidator.setOtherNotMarried(GetDataFieldAsBoolean(dataReader, marriageParty2OtherMarriedField, logsList, logTemplate), logsList, logTemplate)
 
-            voluntarilyContributed = GetDataField(dataReader, marriagePartyVoluntaryContributionField)
+            voluntarilyContributed = GetDataField(dataReader, marriageParty2VoluntaryContributionField)
             ' Any non-empty text counts as a contribution, so values such as "N" or "0" also
             ' become True.
             marriagePartyValidator.setVoluntaryContribution((Not String.IsNullOrEmpty(voluntarilyContributed)), logsList, logTemplate)
