@@ -601,6 +601,15 @@ Partial Module modMain
 			' already ran for the record, such as a stored receipt or an inserted document.
 			WriteConversionLog(0, currentLog.DocNumber, String.Empty, String.Empty, ex.Message, If(ex.InnerException Is Nothing, String.Empty, ex.InnerException.ToString), "Exception occurred creating brand record", ConversionSections.Brands.ToString, EventType.Exception.ToString)
 		End Try
+		' The problems the setters logged for this record are stored with its DocID, as the other
+		' sections do, and the list is cleared for the next record.
+		If logsList.Any Then
+			For Each log As ConversionLog In logsList
+				log.DocID = docID
+			Next
+			ConversionStorage.DataController.ConversionLogProvider.StoreConversionLogs(logsList)
+			logsList.Clear()
+		End If
 	End Sub
 
 #End Region
