@@ -27,9 +27,14 @@ Module MainWindow
     ''' Returns the database.
     ''' </summary>
     Function Convert(ByVal sourceFolder As String, ParamArray sections() As CheckBox) As String
+        Return Convert(sourceFolder, Destination.NewDatabase(), sections)
+    End Function
+
+    ''' <summary>The same, into the given database (one a test has prepared, e.g. its Options).</summary>
+    Function Convert(ByVal sourceFolder As String, ByVal database As String, ParamArray sections() As CheckBox) As String
         Dim form = Open()
         form.txtDestSql.Text = Destination.Server
-        form.txtDestDatabase.Text = Destination.NewDatabase()
+        form.txtDestDatabase.Text = database
         form.txtSrcFiles.Text = sourceFolder
         form.txtLogFolder.Text = Destination.NewFolder()
         Try
