@@ -254,7 +254,6 @@ Partial Module modMain
         End If
         progressStatus = New Status(rowCount)
         odbcDataReader = connOdbc.executeReader()
-        odbcDataReader.Read()
 
         'As long as there are more records in the access database, continue looping
         'using the current authority set, unless the cancel button has been pressed.

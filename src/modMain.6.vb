@@ -83,7 +83,6 @@ Partial Module modMain
         Dim sourceTableReader As OdbcDataReader
 
         sourceTableReader = sourceTableCommand.executeReader
-        sourceTableReader.Read()
 
         ' Cancel is checked once per row, so the current record always finishes first.
         While sourceTableReader.Read And frmMain.CheckBoxCancel.Checked = False
