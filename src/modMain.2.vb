@@ -320,7 +320,7 @@ Partial Module modMain
             'Loop through Source data.
             Do While odbcreader.Read = True And frmMain.CheckBoxCancel.Checked = False
                 status.incrementCount()
-                ProcessCustomers(odbcreader, sqlDestConnection, status, Nothing)
+                ProcessCustomers(odbcreader, sqlDestConnection, status, New List(Of ConversionLog))
             Loop
         End If
 
