@@ -167,7 +167,7 @@ Partial Module modMain
                 logsList.Clear()
             End If
         Catch ex As Exception
-            WriteConversionLog(CInt(currentLog.DocNumber), 0, String.Empty, String.Empty, ex.Message, If(ex.InnerException Is Nothing, String.Empty, ex.InnerException.ToString), "Exception occurred creating Birth/Death record", ConversionSections.BirthDeath.ToString, EventType.Exception.ToString)
+            WriteConversionLog(0, currentLog.DocNumber, String.Empty, String.Empty, ex.Message, If(ex.InnerException Is Nothing, String.Empty, ex.InnerException.ToString), "Exception occurred creating Birth/Death record", ConversionSections.BirthDeath.ToString, EventType.Exception.ToString)
         End Try
 
         ' This also stores entries that were still in the list when an exception skipped the flush

@@ -169,7 +169,7 @@ Partial Module modMain
         Catch ex As Exception
             ' docID is logged as 0 here even if the document row was already inserted. The cause
             ' goes through WriteConversionLog, not through logsList.
-            WriteConversionLog(acl.DocNumber, CStr(0), String.Empty, String.Empty, ex.Message, If(ex.InnerException Is Nothing, String.Empty, ex.InnerException.ToString()), "Exception occurred creating birth record", ConversionSections.Birth.ToString, EventType.Exception.ToString)
+            WriteConversionLog(0, acl.DocNumber, String.Empty, String.Empty, ex.Message, If(ex.InnerException Is Nothing, String.Empty, ex.InnerException.ToString()), "Exception occurred creating birth record", ConversionSections.Birth.ToString, EventType.Exception.ToString)
         End Try
         ' Stores entries left unsaved when an exception skipped the flush inside the Try block.
         ' This also empties the shared list before the next record.
