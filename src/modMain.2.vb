@@ -288,6 +288,7 @@ Partial Module modMain
         Dim odbcreader As OdbcDataReader
         Dim tableName As String = String.Empty
         Dim srcSQL As String = String.Empty
+        Dim logs As New List(Of ConversionLog)
 
         If frmMain.radDb.Checked = True Then
             olecmdSrc = New OleDbCommand
@@ -320,7 +321,7 @@ Partial Module modMain
             'Loop through Source data.
             Do While odbcreader.Read = True And frmMain.CheckBoxCancel.Checked = False
                 status.incrementCount()
-                ProcessCustomers(odbcreader, sqlDestConnection, status, New List(Of ConversionLog))
+                ProcessCustomers(odbcreader, sqlDestConnection, status, logs)
             Loop
         End If
 
