@@ -85,14 +85,14 @@ Partial Public Module GlobalMethods
         ' String on assignment.
         firstDate = cmd.ExecuteScalar
 
-        Dim tmp As String = DateValue(firstDate).ToShortDateString()
+        Dim tmp As String = If(String.IsNullOrEmpty(firstDate), "", DateValue(firstDate).ToShortDateString())
         Dim space As String = " "
 
         ' DateValue keeps only the date part and TimeValue only the time part, and the two are
         ' rejoined with one space; for example, a stored 1998-03-05 14:07:09 becomes "3/5/1998
         ' 2:07:09 PM" under a US culture. The output follows the current culture's short date and
         ' long time patterns.
-        firstDate = tmp & space & TimeValue(firstDate).ToLongTimeString()
+        If Not String.IsNullOrEmpty(firstDate) Then firstDate = tmp & space & TimeValue(firstDate).ToLongTimeString()
 
         If Not String.IsNullOrEmpty(firstDate) Then
             WriteReportEntry(desc & ": " & firstDate)
@@ -114,7 +114,7 @@ Partial Public Module GlobalMethods
 
         ' Same date and time split as for the first date, applied to the latest RecordDateTime
         ' found by the descending sort.
-        lastDate = DateValue(lastDate).ToShortDateString & " " & TimeValue(lastDate).ToLongTimeString
+        If Not String.IsNullOrEmpty(lastDate) Then lastDate = DateValue(lastDate).ToShortDateString & " " & TimeValue(lastDate).ToLongTimeString
 
         If Not String.IsNullOrEmpty(lastDate) Then
             WriteReportEntry(desc & ":  " & lastDate & vbCrLf)
@@ -726,7 +726,7 @@ Partial Public Module GlobalMethods
                                     ' the gap runs, and one review row covers the whole gap.
                                     newNum = (Val(digitText & "") + 1).ToString
 
-                                    If digitText.Length < minLeft Then digitText = digitText.PadLeft(minLeft, "0")
+                                    If newNum.Length < minLeft Then newNum = newNum.PadLeft(minLeft, "0")
 
                                     newMissingDocNumber = fixedText & newNum
 
