@@ -140,8 +140,6 @@ Partial Module modMain
         status = New Status(iCount)
 
         readerDocs = odbcCmd.executeReader
-        readerDocs.Read()
-        status.incrementCount()
 
 
         ' Cancel is checked before each record, so a cancel stops between documents and the

@@ -70,10 +70,6 @@ Partial Module modMain
 
         Status = New Status(numRecords)
         rstParty = SrcPartyCmd.executeReader
-        ' This first row is read and counted but never passed to ProcessParties. Processing starts
-        ' with the second row.
-        rstParty.Read()
-        Status.incrementCount()
         ' And evaluates both sides, so Read() runs before the cancel box is checked. A row read
         ' while cancel is set is dropped, and cancel takes effect between rows.
         While rstParty.Read() And Not frmMain.CheckBoxCancel.Checked
@@ -299,8 +295,6 @@ Partial Module modMain
 
         Status = New Status(numRecords)
         rstLegals = srcLegalsCmd.executeReader
-        rstLegals.Read()
-        Status.incrementCount()
         ' As with parties, a row read after cancel is set is never processed.
         While rstLegals.Read() And Not frmMain.CheckBoxCancel.Checked
             Status.incrementCount()

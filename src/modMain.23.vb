@@ -95,10 +95,6 @@ Partial Module modMain
 
         errStatus = New Status(iPages)
         Dim dr As OdbcDataReader = cmdCounter.executeReader
-        ' This read consumes the first row and counts it, so that row is never passed to
-        ' ProcessImages. The loop below starts at the second row.
-        dr.Read() 'read first row of image control table
-        errStatus.incrementCount()
 
         'read image control table
         While dr.Read = True And frmMain.CheckBoxCancel.Checked = False
