@@ -29,6 +29,17 @@ Module Destination
         Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", name)
     End Function
 
+    ''' <summary>
+    ''' Points the database's resource_path (the image root the sections copy into) at the folder,
+    ''' through the program's own SetOption.
+    ''' </summary>
+    Sub SetResourcePath(ByVal database As String, ByVal folder As String)
+        Using connection As New SqlConnection($"Data Source={Server};Initial Catalog={database};Integrated Security=SSPI;")
+            connection.Open()
+            BrilaLio.GlobalMethods.SetOption("resource_path", folder, connection)
+        End Using
+    End Sub
+
     Function NewFolder() As String
         Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid.ToString("N"))
         IO.Directory.CreateDirectory(folder)

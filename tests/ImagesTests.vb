@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports System.Drawing
 Imports System.IO
 
@@ -82,12 +81,7 @@ Public Class ImagesTests
     ''' </summary>
     Private Function ConvertImages(form As BrilaLio.frmMain, images As String, resources As String, choice As Windows.Forms.RadioButton) As String
         Dim database = Convert(DataFolder("images"), form.chkDocs)
-        Using connection As New SqlConnection($"Data Source={Server};Initial Catalog={database};Integrated Security=SSPI;"),
-              command As New SqlCommand("UPDATE Options SET OptionValue = @path WHERE OptionKey = 'resource_path'", connection)
-            command.Parameters.AddWithValue("@path", resources)
-            connection.Open()
-            command.ExecuteNonQuery()
-        End Using
+        SetResourcePath(database, resources)
         For Each file In {"2020-0001/D1_0001.tif", "2020-0001/D1_0002.tif", "0012/00120345_0001.tif", "0012/00120346_0001.tif"}
             Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(images, "CC", "OPRS", file)))
             IO.File.Copy(Path.Combine(DataFolder("images"), "two.tif"), Path.Combine(images, "CC", "OPRS", file))

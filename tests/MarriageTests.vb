@@ -10,7 +10,7 @@ Public Class MarriageTests
     Private Shared Function DatabaseWithResources(ByRef resources As String) As String
         Dim database = NewDatabase()
         resources = NewFolder()
-        Query(database, "UPDATE Options SET OptionValue = '" & resources & "' WHERE OptionKey = 'resource_path'")
+        SetResourcePath(database, resources)
         Return database
     End Function
 

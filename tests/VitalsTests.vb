@@ -96,8 +96,8 @@ Public Class VitalsTests
         Dim form = Open()
         Dim database = NewDatabase()
         resources = NewFolder()
-        Query(database, "UPDATE Options SET OptionValue = '" & resources & "' WHERE OptionKey = 'resource_path'; " &
-              "INSERT INTO Instruments (Code, Name) VALUES ('DEATHCERT', 'DEATH CERTIFICATE - VITAL')")
+        SetResourcePath(database, resources)
+        Query(database, "INSERT INTO Instruments (Code, Name) VALUES ('DEATHCERT', 'DEATH CERTIFICATE - VITAL')")
         form.txtDestSql.Text = Server
         form.txtDestDatabase.Text = database
         form.txtSrcFiles.Text = DataFolder("vitals")
