@@ -2,9 +2,10 @@ Public Class MenuTests
 
     ''' <summary>
     ''' A destination converted once for the report and log tests: the instruments of
-    ''' tests/data/instruments through Convert, then (Documents does not convert on this branch yet)
-    ''' three OPR documents numbered R[inc:6] with a gap after R000101, one image, two titles, a
-    ''' lien and a marriage license with both parties, stored with INSERTs.
+    ''' tests/data/instruments through Convert, then the rows the reports count, stored with INSERTs
+    ''' so that their numbers and dates are exact (titles and liens have no section): three OPR
+    ''' documents numbered R[inc:6] with a gap after R000101, one image, two titles, a lien and a
+    ''' marriage license with both parties.
     ''' </summary>
     Private Shared ReadOnly Converted As New Lazy(Of String)(
         Function()
