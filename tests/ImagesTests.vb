@@ -42,15 +42,18 @@ Public Class ImagesTests
     <Fact>
     Public Sub ConvertImagesCopiesEachDocumentsPagesAndStoresTheirImagesRows()
         Dim form = Open()
-        Dim images = NewFolder(), resources = NewFolder()
-        Dim database = ConvertImages(form, images, resources, form.radCopy)
+        ' resource_path left as a new database has it: Resources under the runner's working folder.
+        Dim images = NewFolder()
+        Dim page = Path.GetFullPath(Path.Combine("Resources", "Images", "OPR", "2021", "Feb", "07", "2020-0002_0002.tif"))
+        File.Delete(page)
+        Dim database = ConvertImages(form, images, Nothing, form.radCopy)
 
         Assert.Equal("Conversion complete!", form.lblStatus.Text)
         ' 2020-0001 by its ImageKey D1 (both D1_ pages), 2020-0002 by volume 12, pages 345 and 346.
         Assert.Equal({"1 1 2020-0001_0001.tif OPR\2020\Jan\05", "1 2 2020-0001_0002.tif OPR\2020\Jan\05",
                       "2 1 2020-0002_0001.tif OPR\2021\Feb\07", "2 2 2020-0002_0002.tif OPR\2021\Feb\07"},
                      Query(database, "SELECT DocID, PageNumber, FileName, RelativePath FROM Images ORDER BY DocID, PageNumber").Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray)))
-        Assert.True(File.Exists(Path.Combine(resources, "Images", "OPR", "2021", "Feb", "07", "2020-0002_0002.tif")))
+        Assert.True(File.Exists(page))
         Assert.True(File.Exists(Path.Combine(images, "CC", "OPRS", "0012", "00120346_0001.tif")))
         Assert.Contains("No Image File Name (ImageKey) for Doc#: 2020-0002 Linking by Vol/Page Book/Vol/Page: /0012/0345",
                         File.ReadAllText(Path.Combine(form.txtLogFolder.Text, "ConversionLog.txt")))
@@ -76,12 +79,12 @@ Public Class ImagesTests
     End Sub
 
     ''' <summary>
-    ''' Converts the documents of tests/data/images, points resource_path at resources, lays the
-    ''' image files out under images\CC\OPRS and runs Convert Images alone with the given choice.
+    ''' Converts the documents of tests/data/images, points resource_path at resources (if given), lays
+    ''' the image files out under images\CC\OPRS and runs Convert Images alone with the given choice.
     ''' </summary>
     Private Function ConvertImages(form As BrilaLio.frmMain, images As String, resources As String, choice As Windows.Forms.RadioButton) As String
         Dim database = Convert(DataFolder("images"), form.chkDocs)
-        SetResourcePath(database, resources)
+        If resources IsNot Nothing Then SetResourcePath(database, resources)
         For Each file In {"2020-0001/D1_0001.tif", "2020-0001/D1_0002.tif", "0012/00120345_0001.tif", "0012/00120346_0001.tif"}
             Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(images, "CC", "OPRS", file)))
             IO.File.Copy(Path.Combine(DataFolder("images"), "two.tif"), Path.Combine(images, "CC", "OPRS", file))

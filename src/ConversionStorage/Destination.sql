@@ -81,10 +81,10 @@ CREATE TABLE MarriageWitnesses ([WitnessID] int IDENTITY(1,1) PRIMARY KEY, [Lice
     [Zip] varchar(20), [County] varchar(50), [TelephoneNumber] varchar(20));
 
 -- Lookup rows: the image root (the program appends \Images\; a folder under the working folder
--- until the county sets its own), the departments of modMain.vb's *_DEPT_NAME constants, the
--- instrument codes the sections use or fall back to (DEATHCERT is left out: the Instruments
--- section inserts it), and the states.
-INSERT INTO Options ([OptionKey], [OptionValue]) VALUES ('resource_path', 'Resources');
+-- until the county sets its own, written with ./ so that Mono maps the backslashes after it),
+-- the departments of modMain.vb's *_DEPT_NAME constants, the instrument codes the sections use
+-- or fall back to (DEATHCERT is left out: the Instruments section inserts it), and the states.
+INSERT INTO Options ([OptionKey], [OptionValue]) VALUES ('resource_path', './Resources');
 INSERT INTO Departments ([DeptName]) VALUES ('OPR'), ('MARRIAGE'), ('BIRTH'), ('DEATH'), ('MILITARY DISCHARGE'), ('BRANDS');
 INSERT INTO Instruments ([Code], [Name]) VALUES ('MISC', 'MISCELLANEOUS'), ('BC', 'BIRTH CERTIFICATE'), ('MLI', 'MARRIAGE LICENSE'), ('MID', 'MILITARY DISCHARGE');
 INSERT INTO States ([Name], [Abbreviation]) VALUES ('Alabama', 'AL'), ('Alaska', 'AK'), ('Arizona', 'AZ'), ('Arkansas', 'AR'),
