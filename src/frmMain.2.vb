@@ -43,6 +43,7 @@ Partial Public Class frmMain
         ' below. Anything that fails up to this point throws before the cursor and form state are
         ' changed.
         oConnection.Open()
+        Try
         'Set the server & database where the conversion data is stored.
         ConversionStorage.DataController.CreateConnectionString(sDestSql, sDestDatabase)
 
@@ -302,9 +303,9 @@ Partial Public Class frmMain
 
         End If
 
-        ' There is no Try block in this method. An exception from any section skips everything
-        ' from here on: no end row is written, the log writers are not closed, the cursor and form
-        ' state are not restored, and the connections stay open.
+        ' An exception from any section skips the end row and the completion message; the Finally
+        ' below still closes the log writers, restores the cursor and form state and closes the
+        ' connections.
         GlobalMethods.WriteConversionLog(0, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, "End conversion", GlobalMethods.ConversionSections.Conversion.ToString(), GlobalMethods.EventType.End_Conversion.ToString().Replace("_", " "))
         'close the log file
         Me.WriteLogEntry("End conversion [" & Now.ToShortDateString & " " & Now.ToLongTimeString & "]" & Environment.NewLine & Environment.NewLine)
@@ -320,6 +321,12 @@ Partial Public Class frmMain
         'show the completion message
         Dim oStatus As Status = New Status(0)
         oStatus.UpdateMessage("Conversion complete!", True)
+
+        Finally
+        ' After a failure the writers of this run may still be open (Close flushes them; closing a
+        ' closed one does nothing).
+        If GlobalMethods.mLogFileStreamWriter IsNot Nothing Then GlobalMethods.mLogFileStreamWriter.Close()
+        If GlobalMethods.mDocumentLogFileStreamWriter IsNot Nothing Then GlobalMethods.mDocumentLogFileStreamWriter.Close()
 
         'release the mouse pointer
         Me.Cursor = Cursors.Default
@@ -339,6 +346,7 @@ Partial Public Class frmMain
         End If
         oConnection.Close()
         oConnection.Dispose()
+        End Try
 
     End Sub
 
