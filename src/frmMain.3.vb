@@ -457,7 +457,6 @@ Partial Public Class frmMain
         deathMaidenNameField = "MaidenName"
         ' The document number has no death column.
         deathDocNumField = ""
-        deathRecDateField = ""
         ' Book, Page, Volume and Document mirror the birth mapping's document columns.
         deathDocBookField = "Book"
         deathDocPageField = "Page"
@@ -1297,7 +1296,6 @@ Partial Public Class frmMain
         deathInformantField = ""
         deathMaidenNameField = ""
         deathDocNumField = ""
-        deathRecDateField = ""
         ' Book, Page and Volume keep the same column names as the OLE mapping, while the document
         ' type comes from DocType.
         deathDocBookField = "Book"

@@ -83,6 +83,29 @@ Public Class VitalsTests
         Assert.True(IO.File.Exists(IO.Path.Combine(resources, "Images", "DEATH", "2002", "Mar", "10", "2001_0001.tif")))
     End Sub
 
+    <Fact>
+    Public Sub DeathsThroughTheTextFileMappingKeepTheirRecordDate()
+        Dim form = Open()
+        Dim fields = GetType(BrilaLio.modMain).GetFields().Where(Function(f) f.Name.StartsWith("death") AndAlso f.FieldType Is GetType(String)).ToArray()
+        Dim saved = fields.Select(Function(f) f.GetValue(Nothing)).ToArray()
+        Dim resources As String = Nothing
+        Dim database As String
+        Try
+            form.setODBCDeathVariables()
+            ' That mapping names no document number column; DeathData.TXT has InstNum for it.
+            modMain.deathDocNumField = "InstNum"
+            database = ConvertVitals(form.chkDeath, resources)
+        Finally
+            For i = 0 To fields.Length - 1
+                fields(i).SetValue(Nothing, saved(i))
+            Next
+        End Try
+
+        Assert.Equal("Conversion complete!", form.lblStatus.Text)
+        Assert.Equal({"3001|2003-04-11|BLACK|ROSE|1931-06-02|2003-04-02"},
+                     Rows(database, "SELECT d.DocNumber, d.RecordDateTime, b.LastName, b.FirstName, b.BirthDate, b.DeathDate FROM " & VitalJoins))
+    End Sub
+
     Private Const VitalRowsSql As String = "SELECT d.DocNumber, d.RecordDateTime, k.Department, n.Name, i.Book, i.Page, i.VolCert, b.RecordType, b.LastName, b.FirstName, b.MiddleName, "
     Private Const VitalJoins As String = "Documents d JOIN ConversionKey k ON k.DocID = d.DocID JOIN DocInstruments i ON i.DocID = d.DocID " &
         "LEFT JOIN Instruments n ON n.InstrumentID = i.InstrumentID JOIN BirthAndDeath b ON b.DocID = d.DocID"
