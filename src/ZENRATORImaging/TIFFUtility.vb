@@ -44,6 +44,7 @@ Public Class TIFFUtility
             End Try
 
             If bmpImage IsNot Nothing Then
+                Try
                 numPages = bmpImage.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page)
                 ' Page numbers in names are 1-based and padded to four digits, while frame indexes
                 ' are 0-based: a three-page file for "A12" yields A12-0001.tif, A12-0002.tif and
@@ -60,7 +61,9 @@ Public Class TIFFUtility
                     bmpImage.Save(destinationPath & targetFile, encoder, encoderParams)
 
                 Next
+                Finally
                 bmpImage.Dispose()
+                End Try
             End If
         End If
     End Sub
@@ -97,14 +100,19 @@ Public Class TIFFUtility
             End Try
 
             If bmpImage IsNot Nothing Then
+                Try
                 numPages = bmpImage.GetFrameCount(System.Drawing.Imaging.FrameDimension.Page)
-                For i As Integer = 1 To numPages
+                ' Pages are numbered on from startPage, so they follow those the destination
+                ' already holds: startPage 3 writes frame 0 as _0003.
+                For i As Integer = startPage To startPage + numPages - 1
                     targetFile = docNumber & "_" & i.ToString.PadLeft(4, "0"c) & ".tif"
 
-                    bmpImage.SelectActiveFrame(FrameDimension.Page, i - 1)
+                    bmpImage.SelectActiveFrame(FrameDimension.Page, i - startPage)
                     bmpImage.Clone(New Rectangle(0, 0, bmpImage.Width, bmpImage.Height), bmpImage.PixelFormat).Save(destinationPath & targetFile, enc, encParams)
                 Next
+                Finally
                 bmpImage.Dispose()
+                End Try
             End If
         End If
 
@@ -160,7 +168,7 @@ Public Class TIFFUtility
                 Dept += "\"
             End If
 
-            If Not Directory.Exists(newImageDir & "\" & docName) Then
+            If Not Directory.Exists(newImageDir & "\" & Dept & docName) Then
                 Directory.CreateDirectory(newImageDir & "\" & Dept & docName)
             End If
 
