@@ -21,10 +21,10 @@ Public Class ImagesValidator
     ''' FileName must be 1 to 30 characters.
     ''' </summary>
     Public Sub setFileName(ByVal FileName As String)
+        If String.IsNullOrEmpty(FileName) Then Throw New ArgumentOutOfRangeException("FileName", "FileName must have a value")
         If FileName.Length > 30 Then
             Throw New ArgumentOutOfRangeException("FileName", "FileName must be 30 characters or fewer")
         End If
-        If String.IsNullOrEmpty(FileName) Then Throw New ArgumentOutOfRangeException("FileName", "FileName must have a value")
         sFileName = FileName
     End Sub
     Public Sub setID(ByVal ID As Integer)
@@ -41,10 +41,10 @@ Public Class ImagesValidator
     ''' RelativePath must be 1 to 30 characters.
     ''' </summary>
     Public Sub setRelativePath(ByVal RelativePath As String)
+        If String.IsNullOrEmpty(RelativePath) Then Throw New ArgumentOutOfRangeException("RelativePath", "RelativePath must have a value")
         If RelativePath.Length > 30 Then
             Throw New ArgumentOutOfRangeException("RelativePath", "RelativePath must be 30 characters or fewer")
         End If
-        If String.IsNullOrEmpty(RelativePath) Then Throw New ArgumentOutOfRangeException("RelativePath", "RelativePath must have a value")
         sRelativePath = RelativePath
     End Sub
 

@@ -52,7 +52,7 @@ Public Class SubdivisionsValidator
                 ' caller's list.
                 logs.Add(New ConversionStorage.Domain.ConversionLog With {.DocNumber = logTemplate.DocNumber, .ConversionSection = logTemplate.ConversionSection, .Type = CStr(ConversionStorage.enumStore.ErrorType.Warning), .Comment = "Truncating Subdivision Name", .Exception = "Subdivision Name value is longer than 70 characters, truncating this value", .OriginalValue = SubdivisionName, .NewValue = sSubdivisionName})
             Else
-                Throw New ArgumentException("Subdivision Name value is longer than 70 characters", SubdivisionName)
+                Throw New ArgumentException("Subdivision Name value is longer than 70 characters", "SubdivisionName")
             End If
         Else
             sSubdivisionName = SubdivisionName
@@ -69,7 +69,7 @@ Public Class SubdivisionsValidator
                 sSubCode = SubdivisionCode.Substring(0, 10)
                 logs.Add(New ConversionStorage.Domain.ConversionLog With {.DocNumber = logTemplate.DocNumber, .ConversionSection = logTemplate.ConversionSection, .Type = CStr(ConversionStorage.enumStore.ErrorType.Warning), .Comment = "Truncating Subdivision Code", .Exception = "Subdivision Code value is longer than 10 characters, truncating this value", .OriginalValue = SubdivisionCode, .NewValue = sSubCode})
             Else
-                Throw New ArgumentException("Subdivision Code value is longer than 10 characters", SubdivisionCode)
+                Throw New ArgumentException("Subdivision Code value is longer than 10 characters", "SubdivisionCode")
             End If
         Else
             sSubCode = SubdivisionCode
@@ -87,7 +87,7 @@ Public Class SubdivisionsValidator
                 sDescription = SubdivisionDescription.Substring(0, 50)
                 logs.Add(New ConversionStorage.Domain.ConversionLog With {.DocNumber = logTemplate.DocNumber, .ConversionSection = logTemplate.ConversionSection, .Type = CStr(ConversionStorage.enumStore.ErrorType.Warning), .Comment = "Truncating Subdivision Description", .Exception = "Subdivision Description value is longer than 50 characters, truncating this value", .OriginalValue = SubdivisionDescription, .NewValue = sDescription})
             Else
-                Throw New ArgumentOutOfRangeException("Subdivision Description value is longer than 50 characters", SubdivisionDescription)
+                Throw New ArgumentOutOfRangeException("SubdivisionDescription", "Subdivision Description value is longer than 50 characters")
             End If
         Else
             sDescription = SubdivisionDescription
