@@ -172,7 +172,7 @@ Partial Public Class frmMain
             GlobalMethods.WriteConversionLog(0, "", "", "", "", "", "Finished Instruments", GlobalMethods.ConversionSections.Instruments.ToString(), GlobalMethods.EventType.End_Section.ToString().Replace("_", " "))
 
 
-            Me.WriteLogEntry("Converting instruments...")
+            Me.WriteLogEntry("Finished instruments")
         End If
 
         'convert subdivisions table
@@ -183,7 +183,7 @@ Partial Public Class frmMain
             modMain.ConvertSubdivisions(oComSrc, oConnection)
             GlobalMethods.WriteConversionLog(0, "", "", "", "", "", "Finished Subdivisions", GlobalMethods.ConversionSections.Lookups.ToString(), GlobalMethods.EventType.End_Section.ToString().Replace("_", " "))
 
-            Me.WriteLogEntry("Converting subdivisions...")
+            Me.WriteLogEntry("Finished subdivisions")
         End If
 
         'convert customers table
@@ -194,7 +194,7 @@ Partial Public Class frmMain
             GlobalMethods.WriteConversionLog(0, "", "", "", "", "", "Finished Customers", GlobalMethods.ConversionSections.Lookups.ToString(), GlobalMethods.EventType.End_Section.ToString().Replace("_", " "))
 
 
-            Me.WriteLogEntry("Converting Customers...")
+            Me.WriteLogEntry("Finished Customers")
         End If
 
         'convert documents table

@@ -142,13 +142,16 @@ Partial Public Class frmMain
         ' handler with the cursor unchanged.
         con.Open()
 
+        Try
         Cursor = Cursors.WaitCursor
         ' The report runs on the UI thread, so the form does not respond until it returns.
         DoDocCountsReport(con, logFolder)
+        Finally
         Cursor = Cursors.Default
 
         con.Close()
         con.Dispose()
+        End Try
 
     End Sub
     ''' <summary>
@@ -170,12 +173,15 @@ Partial Public Class frmMain
         con.ConnectionString = constr
         con.Open()
 
+        Try
         Cursor = Cursors.WaitCursor
         DoMarriageLicenseBalanceReport(con, logFolder)
+        Finally
         Cursor = Cursors.Default
 
         con.Close()
         con.Dispose()
+        End Try
     End Sub
     ''' <summary>
     ''' Same sequence, for the titles balancing report.
@@ -196,12 +202,15 @@ Partial Public Class frmMain
         con.ConnectionString = constr
         con.Open()
 
+        Try
         Cursor = Cursors.WaitCursor
         DoTitlesBalancingReport(con, logFolder)
+        Finally
         Cursor = Cursors.Default
 
         con.Close()
         con.Dispose()
+        End Try
     End Sub
     ''' <summary>
     ''' Same sequence, for the conversion balancing report, which also receives a new Status object
@@ -224,13 +233,16 @@ Partial Public Class frmMain
         con.ConnectionString = constr
         con.Open()
 
+        Try
         Cursor = Cursors.WaitCursor
         status = New Status(0)
         DoConversionReport(con, logFolder, status)
+        Finally
         Cursor = Cursors.Default
 
         con.Close()
         con.Dispose()
+        End Try
     End Sub
     ''' <summary>
     ''' Runs the search for documents without images against the destination database; unlike the
@@ -256,13 +268,16 @@ Partial Public Class frmMain
         ' database, so the search and that layer work on the same database.
         ConversionStorage.DataController.CreateConnectionString(sqlserv, database)
 
+        Try
         Cursor = Cursors.WaitCursor
         status = New Status(0)
         FindDocumentsWithoutImages(con, status)
+        Finally
         Cursor = Cursors.Default
 
         con.Close()
         con.Dispose()
+        End Try
     End Sub
 
     Private Sub btnTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -382,11 +397,12 @@ Partial Public Class frmMain
     ''' GlobalMethods.SharedConnection.
     ''' </summary>
     Private Sub ViewConversionLogToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ViewConversionLogToolStripMenuItem1.Click
-        Dim f As New Conversions.frmLog
+        Using f As New Conversions.frmLog
         f.ServerName = txtDestSql.Text
         f.DatabaseName = txtDestDatabase.Text
         f.con = GlobalMethods.SharedConnection
         f.ShowDialog()
+        End Using
     End Sub
 
     ''' <summary>
