@@ -81,9 +81,9 @@ Partial Public Module GlobalMethods
         desc = "First Recorded document date and time"
         SQL = "SELECT TOP 1 RecordDateTime FROM Documents ORDER BY RecordDateTime"
         cmd.CommandText = SQL
-        ' Ascending order with TOP 1 returns the earliest RecordDateTime, which is converted to a
-        ' String on assignment.
-        firstDate = cmd.ExecuteScalar
+        ' Ascending order with TOP 1 returns the earliest RecordDateTime, which is joined to an
+        ' empty string, so a NULL date (sorted first) or an empty table gives an empty string.
+        firstDate = cmd.ExecuteScalar & ""
 
         Dim tmp As String = If(String.IsNullOrEmpty(firstDate), "", DateValue(firstDate).ToShortDateString())
         Dim space As String = " "
@@ -110,7 +110,7 @@ Partial Public Module GlobalMethods
         SQL = "SELECT TOP 1 RecordDateTime FROM Documents ORDER BY RecordDateTime DESC"
 
         cmd.CommandText = SQL
-        lastDate = cmd.ExecuteScalar
+        lastDate = cmd.ExecuteScalar & ""
 
         ' Same date and time split as for the first date, applied to the latest RecordDateTime
         ' found by the descending sort.
@@ -337,7 +337,7 @@ Partial Public Module GlobalMethods
             WriteReportEntry(desc & ":")
             WriteReportEntry("Year     Total Records")
             For Each dr As Object In dt.Rows
-                Dim yr As String = dr("Year")
+                Dim yr As String = dr("Year") & ""
                 ' Each count is normalised through Val and then right-aligned in a 12-character
                 ' field after the year.
                 Dim cnt As String = Val(dr("DocCount") & "").ToString()
@@ -377,7 +377,7 @@ Partial Public Module GlobalMethods
             WriteReportEntry(desc & ":")
             WriteReportEntry("Year     Total Records    Docs w/ Images    Docs w/o Images    Total Images")
             For Each dr As Object In dt.Rows
-                Dim yr As String = dr("Year")
+                Dim yr As String = dr("Year") & ""
                 Dim imgCount As String = Val(dr("ImageCount") & "").ToString()
 
                 cmd.Parameters.Clear()

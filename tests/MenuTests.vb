@@ -89,6 +89,23 @@ Public Class MenuTests
     End Sub
 
     <Fact>
+    Public Sub BalancingReportCountsADocumentWithoutARecordingDate()
+        Dim form = Open()
+        Dim database = Convert(DataFolder("instruments"), form.chkInst)
+        ' The undated document sorts first and, with its image, falls in a year of its own.
+        Execute(database, "INSERT INTO Documents (DocNumber, DocNumberPadded, RecordDateTime, DepartmentID, ReceiptID) VALUES (@p0, @p1, NULL, 1, 0), (@p2, @p3, @p4, 1, 0)",
+                "R000200", "R000200".PadLeft(20, "0"c), "R000201", "R000201".PadLeft(20, "0"c), #6/7/2020#)
+        Execute(database, "INSERT INTO Images (DocID, PageNumber, FileName) VALUES (1, 1, @p0)", "R000200_1.tif")
+        Dim shown = Answer(Sub() form.BalancingReportToolStripMenuItem.PerformClick())
+
+        Assert.Equal({": Report Written"}, shown)
+        Dim lines = Report(form, "BalancingReport.txt").Split({vbCrLf, vbLf}, StringSplitOptions.None)
+        Assert.Contains("Number of Index Records Converted: 2", lines)
+        Assert.Contains("2020           1", lines)
+        Assert.Contains("           1", lines)
+    End Sub
+
+    <Fact>
     Public Sub DocCountReportCountsDocumentsByInstrument()
         Dim form = OpenConverted()
         Dim shown = Answer(Sub() form.DocCountReportToolStripMenuItem.PerformClick())
