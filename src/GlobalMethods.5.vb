@@ -519,8 +519,6 @@ Partial Public Module GlobalMethods
                     Dim iex As New ArgumentException(String.Format("Value Too Long" & value & " error trying to truncate value.", fieldName), fieldName, ex)
                     logs.Add(ConversionLogWriter.CreateLogEntry(logTemplate, "Value Too Long", iex, String.Empty, value, EventType.Truncation))
                 End Try
-            Else
-                CheckStringForLengthError = value
             End If
 
         End If

@@ -63,8 +63,10 @@ Public Class VitalsTests
         Assert.Equal({"1|1001_0001.tif|BIRTH\2001\Jan\05", "2|1001_0002.tif|BIRTH\2001\Jan\05"},
                      Rows(database, "SELECT PageNumber, FileName, RelativePath FROM Images ORDER BY PageNumber"))
         Assert.True(IO.File.Exists(IO.Path.Combine(resources, "Images", "BIRTH", "2001", "Jan", "05", "1001_0002.tif")))
-        ' 1002 has no date of birth; the row without a document number is logged and the run goes on.
-        Assert.Equal({"1002|Invalid Date|BirthDate is prior to 1/1/1753 and will not be set", "|Exception|Exception occurred creating birth record"},
+        ' 1001's mother's name holds a line break, stored as a space; 1002 has no date of birth; the row
+        ' without a document number is logged and the run goes on.
+        Assert.Equal({"1001|Invalid Entry|Characters that cannot be stored were removed", "1002|Invalid Date|BirthDate is prior to 1/1/1753 and will not be set",
+                      "|Exception|Exception occurred creating birth record"},
                      Rows(database, "SELECT DocNumber, Type, CASE WHEN Type = 'Exception' THEN Comment ELSE Exception END FROM ConversionLog WHERE ConversionSection = 'Birth' AND Type NOT LIKE '%Section' ORDER BY LogId"))
     End Sub
 
