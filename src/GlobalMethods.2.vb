@@ -159,9 +159,11 @@ Public Module GlobalMethods
         cmd.Connection = con
         Dim qry As String = "SELECT RecordDateTime FROM Documents WHERE DocID = " & docid
         cmd.CommandText = qry
-        Dim ret As Date? = cmd.ExecuteScalar
+        Dim value As Object = cmd.ExecuteScalar
+        Dim ret As Date? = If(IsDBNull(value), Nothing, value)
         cmd.Dispose()
-        ' No matching row leaves ret as Nothing, so the caller gets an empty Date?.
+        ' No matching row or a NULL RecordDateTime leaves ret as Nothing, so the caller gets an
+        ' empty Date?.
         If Not ret Is Nothing Then Return ret
         Return Nothing
     End Function
