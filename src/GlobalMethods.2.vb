@@ -481,17 +481,18 @@ Public Module GlobalMethods
             hour = tm.Substring(0, 1)
             mins = tm.Substring(1, 2)
             sec = "00"
-        ElseIf tm.Length = 4 Then
+        ElseIf tm.Length = 4 AndAlso Not tm.Contains(":") Then
             hour = tm.Substring(0, 2)
             mins = tm.Substring(2, 2)
             sec = "00"
-        ElseIf tm.Length = 5 AndAlso tm.Contains(":") Then
+        ElseIf (tm.Length = 4 OrElse tm.Length = 5) AndAlso tm.Contains(":") Then
             hour = tm.Substring(0, tm.IndexOf(":"))
             mins = tm.Substring(tm.IndexOf(":") + 1, tm.Length - (tm.IndexOf(":") + 1))
             sec = "00"
         Else
             hour = "12"
             mins = "00"
+            sec = "00"
         End If
 
         ' An A anywhere in the suffix wins over a P. With no suffix, the hour is read as a 24-hour
