@@ -159,9 +159,11 @@ Public Module GlobalMethods
         cmd.Connection = con
         Dim qry As String = "SELECT RecordDateTime FROM Documents WHERE DocID = " & docid
         cmd.CommandText = qry
-        Dim ret As Date? = cmd.ExecuteScalar
+        Dim value As Object = cmd.ExecuteScalar
+        Dim ret As Date? = If(IsDBNull(value), Nothing, value)
         cmd.Dispose()
-        ' No matching row leaves ret as Nothing, so the caller gets an empty Date?.
+        ' No matching row or a NULL RecordDateTime leaves ret as Nothing, so the caller gets an
+        ' empty Date?.
         If Not ret Is Nothing Then Return ret
         Return Nothing
     End Function
@@ -479,17 +481,18 @@ Public Module GlobalMethods
             hour = tm.Substring(0, 1)
             mins = tm.Substring(1, 2)
             sec = "00"
-        ElseIf tm.Length = 4 Then
+        ElseIf tm.Length = 4 AndAlso Not tm.Contains(":") Then
             hour = tm.Substring(0, 2)
             mins = tm.Substring(2, 2)
             sec = "00"
-        ElseIf tm.Length = 5 AndAlso tm.Contains(":") Then
+        ElseIf (tm.Length = 4 OrElse tm.Length = 5) AndAlso tm.Contains(":") Then
             hour = tm.Substring(0, tm.IndexOf(":"))
             mins = tm.Substring(tm.IndexOf(":") + 1, tm.Length - (tm.IndexOf(":") + 1))
             sec = "00"
         Else
             hour = "12"
             mins = "00"
+            sec = "00"
         End If
 
         ' An A anywhere in the suffix wins over a P. With no suffix, the hour is read as a 24-hour
