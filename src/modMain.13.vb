@@ -241,8 +241,8 @@ Partial Module modMain
 
                 If hasVolume Then
                     If Not String.IsNullOrEmpty(volume_None) Or Not String.IsNullOrEmpty(page_None) Then
-                        docValidator.setVolume(book_None, logsList, conversionLog)
-                        docValidator.setBook(volume_None, logsList, conversionLog)
+                        docValidator.setVolume(volume_None, logsList, conversionLog)
+                        docValidator.setBook(book_None, logsList, conversionLog)
                         docValidator.setPage(page_None, logsList, conversionLog)
                     End If
                 Else

@@ -39,7 +39,7 @@ Partial Module modMain
         Try
             brideValidator = New MarriagePartiesValidator
             brideValidator.setLicenseID(licenseId)
-            brideValidator.setType(MarriagePartiesValidator.Type.Groom)
+            brideValidator.setType(MarriagePartiesValidator.Type.Bride)
 
             brideValidator.setFirstName(GetDataField(dataReader, marriagePartyFirstNameField), logsList, logTemplate)
 

@@ -33,7 +33,7 @@ Partial Module modMain
             ''parties & Marriage Parties
             marriagePartyValidator = New MarriagePartiesValidator
             marriagePartyValidator.setLicenseID(licenseId)
-            marriagePartyValidator.setType(MarriagePartiesValidator.Type.Bride)
+            marriagePartyValidator.setType(MarriagePartiesValidator.Type.Groom)
             ' Each setter gets logsList and logTemplate so it can log its own invalid value.
             marriagePartyValidator.setFirstName(GetDataField(dataReader, marriageParty2FirstNameField), logsList, logTemplate)
             marriagePartyValidator.setMiddleName(GetDataField(dataReader, marriageParty2MiddleNameField), logsList, logTemplate)

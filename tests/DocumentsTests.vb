@@ -10,9 +10,9 @@ Public Class DocumentsTests
         Return IO.File.ReadAllText(IO.Path.Combine(form.txtLogFolder.Text, name))
     End Function
 
-    ' IN_INST.txt: its first data row is read past unconverted, as the section's reader does; WD
-    ' and MARLIC are translated by PelrinorDocTranslations.txt, ZZZ is not and falls back to MISC,
-    ' and the last row has no filing date and an InstDate not in MM/dd/yyyy.
+    ' IN_INST.txt: WD and MARLIC are translated by PelrinorDocTranslations.txt, ZZZ is not and
+    ' falls back to MISC; the first row's Book 0012 and Volume 5 go to Book and VolCert; the last
+    ' row has no filing date and an InstDate not in MM/dd/yyyy.
     <Fact>
     Public Sub DocumentsConvertWithTranslatedTypesFeesAndLoggedProblems()
         Dim form = Open()
@@ -25,7 +25,7 @@ Public Class DocumentsTests
         End Try
 
         Assert.Equal("Conversion complete!", form.lblStatus.Text)
-        Assert.Equal({"2020000101|MISC|2020-03-10 00:00|2020-03-14 10:15||2020-03-20 00:00|TX|2|25.50|1|5|34|12",
+        Assert.Equal({"2020000101|MISC|2020-03-10 00:00|2020-03-14 10:15||2020-03-20 00:00|TX|2|25.50|1|12|34|5",
                       "2020000102|MLI|2020-03-15 00:00|2020-03-15 11:00||||1|0.00|0|||",
                       "2020000103|MISC||1800-01-01 00:00||||0|0.00|0|||"},
                      Rows(database, "SELECT d.DocNumber, i.Code, d.DocumentDate, d.RecordDateTime, d.ValidatedDate, d.DateReturned, d.ReturnState, d.Pages, d.Paid, d.ReceiptID, di.Book, di.Page, di.VolCert " &

@@ -49,8 +49,9 @@ Public Class MarriageTests
         Assert.Equal({"ML-7|1|2001-05-20 00:00|2001-05-01 10:30|REV GRAY-Minister|True|TX"},
                      Rows(database, "SELECT LicenseNumber, RecordedDocID, RecordedDate, ApplicationDate, " &
                                     "CeremonyPerformedBy, HadCounciling, Abbreviation FROM MarriageLicenses JOIN States ON StateID = MailToState"))
-        ' Party 1 (type 1) has its own proof of identity, party 2 (type 2) its own contribution; the SSNs are stored encrypted.
-        Assert.Equal({"1|1|JOHN|DOE|DL 1234|1|0|False", "1|2|ANN|ROE|PASSPORT 99|2|44|True"},
+        ' Party 1 is stored as the bride (type 2) with its own proof of identity, party 2 as the groom (type 1) with its own
+        ' contribution; the SSNs are stored encrypted.
+        Assert.Equal({"1|1|ANN|ROE|PASSPORT 99|2|44|True", "1|2|JOHN|DOE|DL 1234|1|0|False"},
                      Rows(database, "SELECT LicenseID, Type, FirstName, LastName, ProofDescription, ProofTypeID, POB, VoluntaryContribution FROM MarriageParties ORDER BY Type"))
         Assert.DoesNotContain(Rows(database, "SELECT SSN FROM MarriageParties"), Function(ssn) ssn = "" OrElse ssn.Contains("6789") OrElse ssn.Contains("4321"))
         Assert.Equal({"1|DOE JOHN Q|1", "1|ROE ANN|2"}, Rows(database, "SELECT DocID, PartyName, PartyType FROM Parties ORDER BY PartyType"))
