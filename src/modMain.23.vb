@@ -135,8 +135,7 @@ Partial Module modMain
         Dim bIsTaxDocument As Boolean = False
 
         ' Any exception in this block ends work on the current document at that point and is
-        ' discarded without a log entry. For example, CDate fails on a record date that is not a
-        ' date.
+        ' logged for it. For example, CDate fails on a record date that is not a date.
         Try
             sImageFullPath = String.Empty
             Dim propertyType As String = ""
@@ -360,6 +359,7 @@ Partial Module modMain
                 Next
             End If
         Catch ex As Exception
+            logsList.Add(ConversionLogWriter.CreateLogEntry(iDocID, sDocNum, ConversionSections.Images, "Exception occurred processing images", ex.Message, If(ex.InnerException Is Nothing, String.Empty, ex.InnerException.Message), String.Empty, String.Empty, EventType.Exception))
         End Try
 
         ' The shared log list is saved after every document and emptied, so entries never carry

@@ -78,6 +78,20 @@ Public Class ImagesTests
         Assert.Empty(Directory.GetFiles(images, "*.tif", SearchOption.AllDirectories))
     End Sub
 
+    <Fact>
+    Public Sub ConvertImagesLogsEachDocumentWhoseImagesCannotBePlaced()
+        Dim form = Open()
+        ' resource_path lies under a file, so no image folder can be made there.
+        Dim blocker = Path.Combine(NewFolder(), "blocker")
+        File.WriteAllText(blocker, "")
+        Dim database = ConvertImages(form, NewFolder(), Path.Combine(blocker, "Resources"), form.radCopy)
+
+        Assert.Equal("Conversion complete!", form.lblStatus.Text)
+        Assert.Empty(Query(database, "SELECT * FROM Images").Rows)
+        Assert.Equal({"1 2020-0001 Images Exception", "2 2020-0002 Images Exception"},
+                     Query(database, "SELECT DocID, DocNumber, ConversionSection, Type FROM ConversionLog WHERE Comment = 'Exception occurred processing images' ORDER BY DocID").Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray)))
+    End Sub
+
     ''' <summary>
     ''' Converts the documents of tests/data/images, points resource_path at resources (if given), lays
     ''' the image files out under images\CC\OPRS and runs Convert Images alone with the given choice.
