@@ -140,9 +140,10 @@ Partial Module modMain
     ''' matching groom row, hands each to ProcessMarriageParties and ProcessMarriagePartiesParents,
     ''' and finally writes all gathered logs to the database.
     ''' </summary>
-    Public Sub ProcessMarriagePartiesFromDBTable(ByVal dataReader As Object, ByVal sqlDestConnection As SqlConnection, ByVal iDocID As Integer, ByVal docNumToLog As String, ByVal logs As List(Of ConversionLog), licenseId As Integer?)
+    Public Sub ProcessMarriagePartiesFromDBTable(ByVal dataReader As Object, ByVal sqlDestConnection As SqlConnection, ByVal iDocID As Integer, ByVal docNumToLog As String, ByVal logs As List(Of ConversionLog), licenseId As Integer?, ByVal conSrc As Object)
         Try
             Dim cmd As New Odbc.OdbcCommand()
+            cmd.Connection = conSrc
             Dim strSQL As String
             Dim ds As New DataTable
             Dim logTemplate As ConversionLog
@@ -182,6 +183,7 @@ Partial Module modMain
                 i1 = ProcessMarriageParties(odbcDataReader, sqlDestConnection, i, count, logs, licenseId, MarriagePartiesValidator.Type.Bride)
                 ProcessMarriagePartiesParents(odbcDataReader, sqlDestConnection, i, count, logs, i1)
             End While
+            odbcDataReader.Close()
 
             'Get Data from Groom Table
             strSQL = "SELECT * FROM " & marriageGroomTable & " WHERE " & marriageLicenseNumberField & " = ?"
@@ -189,6 +191,7 @@ Partial Module modMain
             cmd.Parameters.Clear()
             cmd.Parameters.AddWithValue("?", LicenseNo)
             da.SelectCommand = cmd
+            ds = New DataTable
             da.Fill(ds)
             count = ds.Rows.Count
             i = 0

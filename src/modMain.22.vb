@@ -110,10 +110,10 @@ Partial Module modMain
 
             ' The new ID is read only after the store, so this call has to stay after
             ' StoreMarriageParties.
-            Dim newMarriagePartyID = GetNewRecordID(sqlDestConnection, "MarrageParties")
+            Dim newMarriagePartyID = GetNewRecordID(sqlDestConnection, "MarriageParties")
 
 
-            Return newMarriagePartyID
+            ProcessMarriageParties = newMarriagePartyID
 
         Catch ex As Exception
 
@@ -388,8 +388,7 @@ Partial Module modMain
         ' counted.
         If System.IO.Directory.Exists(folderBeingProcessed) And Not frmMain.CheckBoxCancel.Checked Then
             Try
-                ' Only a folder that can't be listed is skipped. An exception from GetFiles below
-                ' is not caught here.
+                ' Only a folder that can't be listed is skipped, here and for its files below.
                 Dim directories() As String = Directory.GetDirectories(folderBeingProcessed)
                 For Each direc As String In directories
                     getFileCount(direc)
@@ -398,7 +397,13 @@ Partial Module modMain
                 Trace.TraceWarning(ue.Message)
             End Try
 
-            For Each sfile As String In Directory.GetFiles(folderBeingProcessed)
+            Dim files() As String = {}
+            Try
+                files = Directory.GetFiles(folderBeingProcessed)
+            Catch ue As UnauthorizedAccessException
+                Trace.TraceWarning(ue.Message)
+            End Try
+            For Each sfile As String In files
                 If System.IO.File.Exists(sfile) Then
                     totalFileCount += 1
                 End If
@@ -449,7 +454,13 @@ Partial Module modMain
                 copyMoveType = GlobalMethods.CopyOrMoveImage.CopyOverwrite
             End If
 
-            For Each sFromFile As String In Directory.GetFiles(folderBeingProcessed)
+            Dim files() As String = {}
+            Try
+                files = Directory.GetFiles(folderBeingProcessed)
+            Catch ue As UnauthorizedAccessException
+                Trace.TraceWarning(ue.Message)
+            End Try
+            For Each sFromFile As String In files
                 status.incrementCount()
                 ' The extension test ignores case, so .tif and .TIF both match but .tiff does not.
                 ' Every file still advances the status count, so the count matches getFileCount,
