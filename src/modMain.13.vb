@@ -431,8 +431,10 @@ Partial Module modMain
             End If
         Catch ex As Exception
             ' Exceptions are written directly with doc ID 0 and the failing field. Entries already
-            ' in logsList are neither stored nor cleared here.
+            ' in logsList are stored as they are and cleared, so the next row does not take them.
             GlobalMethods.WriteConversionLog(0, conversionLog.DocNumber, docDescription, docInstCode, ex.Message, If(ex.InnerException Is Nothing, String.Empty, ex.InnerException.ToString), "Exception occurred processing field: " & fieldId, GlobalMethods.ConversionSections.Documents.ToString, GlobalMethods.EventType.Exception.ToString)
+            ConversionLogProvider.StoreConversionLogs(logsList)
+            logsList.Clear()
         End Try
 
     End Sub
