@@ -129,9 +129,9 @@ Partial Module modMain
             birthAndDeathClass.setReturnAdd1(GetDataField(dataReader, militaryReturnAdd1Field), logsList, logEntry)
             birthAndDeathClass.setReturnAdd2(GetDataField(dataReader, militaryReturnAdd2Field), logsList, logEntry)
             Dim retCity As String = GetDataField(dataReader, militaryReturnCityField)
-            Dim retState As String = GlobalMethods.GetStateCode(sqlDestConnection, retCity)
+            Dim retState As String = GlobalMethods.GetStateCode(sqlDestConnection, GetDataField(dataReader, militaryReturnStateField))
             birthAndDeathClass.setReturnState(retState, logsList, logEntry)
-            birthAndDeathClass.setReturnState(GetDataField(dataReader, militaryReturnStateField), logsList, logEntry)
+            birthAndDeathClass.setReturnCity(retCity, logsList, logEntry)
             birthAndDeathClass.setReturnZip(GetDataField(dataReader, militaryReturnZipField), logsList, logEntry)
             birthAndDeathClass.setPages(GetDataFieldAsInteger(dataReader, militaryPagesField, logsList, logEntry), logsList, logEntry)
 
@@ -158,7 +158,7 @@ Partial Module modMain
 
             Else
                 WriteConversionLog(docID, logEntry.DocNumber, String.Empty, String.Empty, Nothing, "Error creating military document doc# " & docNumber, _
-                                 "Military Document not created", GlobalMethods.ConversionSections.Death.ToString, GlobalMethods.EventType.Exception.ToString)
+                                 "Military Document not created", GlobalMethods.ConversionSections.Military.ToString, GlobalMethods.EventType.Exception.ToString)
             End If
 
             ' Every log gathered for this record is stamped with docID. This is 0 when the insert
@@ -174,8 +174,17 @@ Partial Module modMain
             ' docID may still be 0 here if the exception occurred before the document was
             ' inserted.
             WriteConversionLog(docID, logEntry.DocNumber, String.Empty, String.Empty, ex.Message, If(ex.InnerException Is Nothing, String.Empty, ex.InnerException.ToString), _
-                                 "Exception occurred creating death record", GlobalMethods.ConversionSections.Death.ToString, GlobalMethods.EventType.Exception.ToString)
+                                 "Exception occurred creating military record", GlobalMethods.ConversionSections.Military.ToString, GlobalMethods.EventType.Exception.ToString)
         End Try
+        ' Stores entries left unsaved when an exception skipped the flush inside the Try block, so
+        ' the next record does not store them under its own docID.
+        If logsList.Any Then
+            For Each log As ConversionLog In logsList
+                log.DocID = docID
+            Next
+            ConversionStorage.DataController.ConversionLogProvider.StoreConversionLogs(logsList)
+            logsList.Clear()
+        End If
 
     End Sub
 
