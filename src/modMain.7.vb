@@ -251,11 +251,19 @@ Partial Module modMain
             End If
         Catch ex As Exception
             ' Errors after the document insert land here too, so the document may already be
-            ' stored. Entries added to logsList before the exception are neither stored nor
-            ' cleared in this path.
+            ' stored. Entries added to logsList before the exception are stored below.
             WriteConversionLog(0, convLogDocNumber.DocNumber, String.Empty, String.Empty, ex.Message, If(ex.InnerException Is Nothing, String.Empty, ex.InnerException.ToString), _
                                "Exception occurred creating death record", GlobalMethods.ConversionSections.Death.ToString, GlobalMethods.EventType.Exception.ToString)
         End Try
+        ' Stores entries left unsaved when an exception skipped the flush inside the Try block, so
+        ' the next record does not store them under its own DocID.
+        If (logsList.Any) Then
+            For Each log As ConversionLog In logsList
+                log.DocID = DocID
+            Next
+            ConversionStorage.DataController.ConversionLogProvider.StoreConversionLogs(logsList)
+            logsList.Clear()
+        End If
     End Sub
 
 End Module
