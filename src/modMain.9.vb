@@ -315,6 +315,9 @@ Partial Module modMain
 
 			End If
 
+			' Without a document (none found to update, or the insert stored nothing) there is nothing
+			' to hang custom field values on, so the record ends here.
+			If docID = 0 Then Exit Try
 			sqlCommand = New SqlCommand
 			sqlCommand.Connection = sqlDestConnection
 
@@ -450,15 +453,14 @@ Partial Module modMain
 				If Not String.IsNullOrEmpty(currentValue8) Then
 					' Assigning the string to a DateTime uses Visual Basic's implicit conversion
 					' with the current culture, so "03/15/1998" becomes 15 March 1998 under en-US.
-					' Text that is not a date throws, the outer Catch logs it, and the record's
-					' remaining custom fields are not stored.
-					currentDate = currentValue8
+					' Text that is not a date is not converted and is stored as it was read.
+					If IsDate(currentValue8) Then currentDate = currentValue8
 					newCustomFieldValue8 = New ConversionStorage.Domain.CustomFieldValue
 					newCustomFieldValue8.FieldID = customFieldID
 					newCustomFieldValue8.DocID = docID
 					' FieldValue receives the converted DateTime rather than the raw text, so
 					' every stored file date takes the same form whatever the legacy spelling was.
-					newCustomFieldValue8.FieldValue = currentDate
+					newCustomFieldValue8.FieldValue = If(IsDate(currentValue8), CStr(currentDate), currentValue8)
 					Dim tempCustomFieldValue8 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue8
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue8)
@@ -470,13 +472,13 @@ Partial Module modMain
 				customFieldID = GetCustomFieldID(sqlDestConnection, customFieldGroupID, brandsTransferDateCustomField)
 				currentValue9 = GetDataField(dataReader, brandsTransferDateField)
 				If Not String.IsNullOrEmpty(currentValue9) Then
-					' The transfer date goes through the same implicit conversion as the file date
-					' and throws the same way on text that is not a date.
-					currentDate2 = currentValue9
+					' The transfer date goes through the same implicit conversion as the file date,
+					' and text that is not a date is likewise stored as it was read.
+					If IsDate(currentValue9) Then currentDate2 = currentValue9
 					newCustomFieldValue9 = New ConversionStorage.Domain.CustomFieldValue
 					newCustomFieldValue9.FieldID = customFieldID
 					newCustomFieldValue9.DocID = docID
-					newCustomFieldValue9.FieldValue = currentDate2
+					newCustomFieldValue9.FieldValue = If(IsDate(currentValue9), CStr(currentDate2), currentValue9)
 					Dim tempCustomFieldValue9 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue9
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue9)
