@@ -216,6 +216,7 @@ Partial Module modMain
                 status.incrementCount()
                 ProcessSubdivisions(olereader, sqlDestConnection, status)
             Loop
+            olereader.Close()
         Else
             odbcreader = olecmdSrc.executeReader
             'Loop through Source data.
@@ -223,6 +224,7 @@ Partial Module modMain
                 status.incrementCount()
                 ProcessSubdivisions(odbcreader, sqlDestConnection, status)
             Loop
+            odbcreader.Close()
         End If
 
 
@@ -316,6 +318,7 @@ Partial Module modMain
                 status.incrementCount()
                 ProcessCustomers(olereader, sqlDestConnection, Nothing, Nothing)
             Loop
+            olereader.Close()
         Else
             odbcreader = olecmdSrc.executeReader
             'Loop through Source data.
@@ -323,6 +326,7 @@ Partial Module modMain
                 status.incrementCount()
                 ProcessCustomers(odbcreader, sqlDestConnection, status, logs)
             Loop
+            odbcreader.Close()
         End If
 
 
