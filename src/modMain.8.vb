@@ -24,7 +24,9 @@ Partial Module modMain
         Dim DESTINATION As String
         Dim sqlCmd As New SqlClient.SqlCommand
         Dim sSQL As String
-        Dim sDocIDs() As String = Nothing
+        ' The document of this row of the images table, named by its number as the caller names it.
+        Dim sDocIDs() As String = {GetDataField(datareader, sImageDocumentNumField)}
+        Dim iDocID As Integer
 
         sqlCmd.Connection = sqlConnectuin
 
@@ -70,8 +72,10 @@ Partial Module modMain
         sqlCmd.CommandText = sSQL
         st = sqlCmd.ExecuteScalar & "\Images\"
 
-        sSQL = "SELECT DepartmentID FROM Documents WHERE DocID = 0"
+        iDocID = GlobalMethods.GetKeyId(sqlConnectuin, sDocIDs(0))
+        sSQL = "SELECT DepartmentID FROM Documents WHERE DocID = @DocID"
         sqlCmd.CommandText = sSQL
+        sqlCmd.Parameters.AddWithValue("@DocID", iDocID)
 
         img = New List(Of ConversionStorage.Domain.Image)
 
@@ -80,7 +84,7 @@ Partial Module modMain
         iPgCount = CInt(Val(sqlCmd.ExecuteScalar & ""))
 
         deptname = GlobalMethods.GetDeptName(sqlConnectuin, iPgCount)
-        RecordDate = GlobalMethods.GetRecordDate(sqlConnectuin, 0)
+        RecordDate = GlobalMethods.GetRecordDate(sqlConnectuin, iDocID)
         ' In the Format pattern "\\" is a literal backslash, giving folders of department, year,
         ' month abbreviation and day.
         ImportPgName = deptname & "\" & Format(RecordDate, "yyyy\\MMM\\dd")
@@ -88,7 +92,7 @@ Partial Module modMain
         For Each sDocID In sDocIDs    'for each file copy the corresponding image(s) and import it for the preprocessor
 
             imgFN = sDocID
-            iPageCount = GlobalMethods.GetDocPages(sqlConnectuin, 0)
+            iPageCount = GlobalMethods.GetDocPages(sqlConnectuin, iDocID)
             imgFN = imgFN & ".TIF"
             ' New pages number on from the pages already stored, starting at the count plus one.
             iPageCount = iPageCount + 1
@@ -99,6 +103,7 @@ Partial Module modMain
             If File.Exists(sSourceFolder & imgFN) Then
                 bmpTemp = Bitmap.FromFile(DESTINATION & srcFolder & "\" & imgFN)
                 iFrameCount = bmpTemp.GetFrameCount(FrameDimension.Page)
+                bmpTemp.Dispose()
 
                 If iFrameCount > 1 Then
                     oTiff.SplitMultiPageTiff(sSourceFolder & imgFN, srcFolder, iPageCount, sSourceFolder)
@@ -112,7 +117,7 @@ Partial Module modMain
                         ' wider.
                         sPgFileName = sRelFilepath & "-" & iTmpPg.ToString.PadLeft(4, "0") & ".tif"
                         img2 = New BrilaLio.ImagesValidator
-                        img2.setDocID(1)
+                        img2.setDocID(iDocID)
                         img2.setPageNumber(iTmpPg)
                         img2.setFileName(sPgFileName)
                         img2.setRelativePath(ImportPgName)
@@ -127,7 +132,7 @@ Partial Module modMain
                     sSingleRelFilepath = srcFolder.Substring(srcFolder.IndexOf("\") + 1, srcFolder.Length - (srcFolder.IndexOf("\") + 1))
                     sSinglePgFileName = sSingleRelFilepath & "-" & iPageCount.ToString.PadLeft(4, "0") & ".tif"
                     img11 = New BrilaLio.ImagesValidator
-                    img11.setDocID(1)
+                    img11.setDocID(iDocID)
                     img11.setPageNumber(iPageCount)
                     img11.setFileName(sSinglePgFileName)
                     img11.setRelativePath(ImportPgName)
