@@ -67,13 +67,16 @@ Public Class MarriageTests
         Dim resources As String = Nothing
         Dim database = DatabaseWithResources(resources)
         form.txtDestImages.Text = DataFolder("military")
-        Convert(DataFolder("military"), database, form.chkConvMilitary)
+        WithMapping({"militaryReturnCityField=ReturnCity", "militaryReturnStateField=ReturnState"},
+                    Sub() Convert(DataFolder("military"), database, form.chkConvMilitary))
 
         Assert.Equal("Conversion complete!", form.lblStatus.Text)
         Assert.Equal({"1|M-100|1998-03-15 00:00|1970-06-30 00:00|12|34|2", "2|M-101|1800-01-01 00:00||||"},
                      Rows(database, "SELECT d.DocID, DocNumber, RecordDateTime, DocumentDate, Book, Page, VolCert " &
                                     "FROM Documents d JOIN DocInstruments i ON i.DocID = d.DocID JOIN Instruments n ON n.InstrumentID = i.InstrumentID WHERE Code = 'MID' ORDER BY d.DocID"))
         Assert.Contains("DischargeType: HONORABLE", Query(database, "SELECT Notes FROM Documents WHERE DocID = 1").Rows(0)(0).ToString())
+        ' The return state is looked up from its own column; the city is kept.
+        Assert.Equal({"SPRINGFIELD|IL"}, Rows(database, "SELECT ReturnCity, ReturnState FROM Documents WHERE DocID = 1"))
         Assert.Equal({"1|SMITH JOHN A|2", "1|US ARMY|1", "2|DOE JANE|2", "2|US MARINES|1"}, Rows(database, "SELECT DocID, PartyName, PartyType FROM Parties ORDER BY PartyID"))
         Assert.Equal({"1|1|M-100_0001.tif|MILITARY DISCHARGE\1998\Mar\15"}, Rows(database, "SELECT DocID, PageNumber, FileName, RelativePath FROM Images"))
         Assert.True(IO.File.Exists(IO.Path.Combine(resources, "Images", "MILITARY DISCHARGE", "1998", "Mar", "15", "M-100_0001.tif")))
@@ -86,6 +89,7 @@ Public Class MarriageTests
     Public Sub BrandsConvertAsConfiguredWithReceiptAndCustomFieldValues()
         Dim form = Open()
         Dim database As String = Nothing
+        Dim updated As String = Nothing
         ' The county's mapping names no brands table; this configuration maps [BRANDS.txt], every custom field column included.
         WithMapping({"brandsTable=[BRANDS.txt]", "brandsDocNumField=DocNumber", "brandsIdField=DocNumber", "brandsInstrumentTypeName=MISCELLANEOUS",
                      "brandsFileDateField=RecordDate", "brandsOwnerNameField=Owner", "brandsFeeField=Fee", "brandsCommentsField=Remarks",
@@ -94,7 +98,16 @@ Public Class MarriageTests
                      "brandsTransferDateField=TransferDate", "brandsAnimalTypeField=AnimalType", "brandsAnimalSexField=AnimalSex",
                      "brandsEarMarkField=EarMark", "brandsSide1Field=Side1", "brandsSide2Field=Side2",
                      "brandsLocation1FieldName=Location1", "brandsLocation2FieldName=Location2"},
-                    Sub() database = Convert(DataFolder("brands"), form.chkBrands))
+                    Sub()
+                        database = Convert(DataFolder("brands"), form.chkBrands)
+                        ' Update mode into an empty database: no brand has a document to update.
+                        form.radUpdateDocs.Checked = True
+                        Try
+                            updated = Convert(DataFolder("brands"), form.chkBrands)
+                        Finally
+                            form.radAddDocs.Checked = True
+                        End Try
+                    End Sub)
 
         Assert.Equal("Conversion complete!", form.lblStatus.Text)
         Assert.Equal({"1|B-1|1999-04-01 00:00|JOE RANCHER|15|COMMENTS: RENEWED|CO000001|MISCELLANEOUS", "2|B-2|1800-01-01 00:00|ANN OWNER|0|||MISCELLANEOUS"},
@@ -102,11 +115,15 @@ Public Class MarriageTests
                                     "FROM Documents d LEFT JOIN Receipts r ON r.ReceiptID = d.ReceiptID JOIN DocInstruments i ON i.DocID = d.DocID " &
                                     "JOIN Instruments n ON n.InstrumentID = i.InstrumentID ORDER BY d.DocID"))
         Assert.Equal({"1|B-1|Brands", "2|B-2|Brands"}, Rows(database, "SELECT DocID, DocumentID, Department FROM ConversionKey ORDER BY DocID"))
-        Assert.Equal({"1|BAR X", "1|X", "1|LAZY K", "1|CATTLE", "1|LEFT HIP", "2|HORSES"},
+        ' The second brand's transfer date is no date: it is kept as read, and its later fields are stored too.
+        Assert.Equal({"1|BAR X", "1|X", "1|LAZY K", "1|CATTLE", "1|LEFT HIP", "2|SOON", "2|HORSES"},
                      Rows(database, "SELECT DocID, FieldValue FROM CustomFieldValues WHERE FieldValue NOT LIKE '%/%' ORDER BY CustomFieldValueID"))
         ' The second brand has a blank filing date and a fee that is no number.
         Assert.Equal({"2|B-2|abc"}, Rows(database, "SELECT DocID, DocNumber, OriginalValue FROM ConversionLog WHERE Comment = 'Invalid Decimal'"))
         Assert.Contains("Doc#: B-2 Blank Filing Date using: 01/01/1800", IO.File.ReadAllText(IO.Path.Combine(form.txtLogFolder.Text, "ConversionLog.txt")))
+        ' Update mode finds no document for either brand: each is logged, and no custom field value is stored.
+        Assert.Equal({"B-1", "B-2"}, Rows(updated, "SELECT DocNumber FROM ConversionLog WHERE Comment = 'Unable to find document docId to do update' ORDER BY LogId"))
+        Assert.Empty(Rows(updated, "SELECT DocID, FieldValue FROM CustomFieldValues"))
     End Sub
 
 End Class

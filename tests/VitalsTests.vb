@@ -23,9 +23,10 @@ Public Class VitalsTests
         Assert.Equal("Conversion complete!", form.lblStatus.Text)
         Assert.Equal({"OAK HILLS ADDITION|OAKH|0", "RIVERSIDE ESTATES PHASE TWO AND THE LANDS NORTH OF THE OLD MILL CREEK |RIVERSIDE2|0"},
                      Rows(database, "SELECT SubdivisionName, SubCode, CityID FROM Subdivisions ORDER BY SubdivisionID"))
-        ' A blank CreditCustomer is no Boolean: that customer is logged and skipped.
-        Assert.Equal({"ACME TITLE CO|100 MAIN ST|SUITE 2|SPRINGFIELD|IL|62701|217-555-0100|title@acme.test|JANE DOE|True|False|AC01"},
-                     Rows(database, "SELECT Name, Address1, Address2, City, State, Zip, Phone, EMail, Contact, Credit, Debit, ExternalID FROM Customers"))
+        ' A blank CreditCustomer is no Boolean: that customer is logged and skipped. Each debit flag is stored as read.
+        Assert.Equal({"ACME TITLE CO|100 MAIN ST|SUITE 2|SPRINGFIELD|IL|62701|217-555-0100|title@acme.test|JANE DOE|True|False|AC01",
+                      "CITY CLERK|1 CITY HALL||SPRINGFIELD|IL|62701||||False|True|CC03"},
+                     Rows(database, "SELECT Name, Address1, Address2, City, State, Zip, Phone, EMail, Contact, Credit, Debit, ExternalID FROM Customers ORDER BY CustomerID"))
         Assert.Equal({"Subdivisions|Truncating Subdivision Name", "Subdivisions|Truncating Subdivision Code",
                       "Customers|Exception occurred processing customer record for BOB SMITH"},
                      Rows(database, "SELECT ConversionSection, Comment FROM ConversionLog WHERE ConversionSection <> 'Lookups' AND ConversionSection <> 'Conversion' ORDER BY LogId"))
