@@ -101,7 +101,7 @@ Partial Module modMain
 
             Debit = GetDataField(dataReader, "DebitCustomer")
             Debit = Cleaner.cleanText(Debit, logs, logEntry)
-            validator.setDebit(CBool(Debit))
+            validator.setDebit(Debit <> "" AndAlso CBool(Debit))
 
             CustomerCode = GetDataField(dataReader, "CustomerCode")
             CustomerCode = Cleaner.cleanText(CustomerCode, logs, logEntry)
