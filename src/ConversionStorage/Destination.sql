@@ -1,7 +1,7 @@
 -- Destination database of the conversion: every table and column that the program's SQL and the
 -- ConversionStorage providers use, and the lookup rows the program reads but never writes.
 -- ConversionKey, ConversionLog and ConvReviewMissingDocsDB are not here: the program creates them
--- itself when they are missing (frmMain.2.vb). Text widths follow the validators' length checks.
+-- itself when they are missing (frmMain.Convert.vb). Text widths follow the validators' length checks.
 
 -- Settings and lookups
 CREATE TABLE Options ([OptionID] int IDENTITY(1,1) PRIMARY KEY, [OptionKey] varchar(100), [OptionValue] varchar(1000));
