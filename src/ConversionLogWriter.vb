@@ -1,6 +1,5 @@
 Imports ConversionStorage
 Imports ConversionStorage.Domain
-Imports GlobalMethods
 
 
 Public Class ConversionLogWriter
@@ -27,7 +26,7 @@ Public Class ConversionLogWriter
         If Not IsNothing(Exception) Then
             sException = Exception.Message
             If Not IsNothing(Exception.InnerException) Then
-                sInnerException = Exception.InnerException.Message.ToString
+                sInnerException = Exception.InnerException.Message
             End If
         End If
 
@@ -96,7 +95,7 @@ Public Class ConversionLogWriter
         If Not IsNothing(Exception) Then
             sException = Exception.Message
             If Not IsNothing(Exception.InnerException) Then
-                sInnerException = Exception.InnerException.Message.ToString
+                sInnerException = Exception.InnerException.Message
             End If
         End If
         LogError(DocID, DocNum, ConversionSection, Comment, sException, sInnerException, String.Empty, String.Empty, Type)
@@ -163,7 +162,7 @@ Public Class ConversionLogWriter
         If Not IsNothing([Exception]) Then
             LogEntry.Exception = [Exception].Message
             If Not IsNothing([Exception].InnerException) Then
-                LogEntry.InnerException = [Exception].InnerException.Message.ToString
+                LogEntry.InnerException = [Exception].InnerException.Message
             End If
         End If
         Return LogEntry
@@ -179,20 +178,19 @@ Public Class ConversionLogWriter
     Public Shared Sub logErrorMessages(ByVal fieldname As String, ByVal Type As String, ByVal comment As String, ByVal exception As String, _
         ByVal sourceValue As String, Optional ByVal newValue As String = "", Optional ByVal logs As List(Of ConversionLog) = Nothing, Optional ByVal logTemplate As ConversionLog = Nothing)
 
-        Dim _ConvTXErrs As List(Of ConversionLog) = logs
-        Dim _ConvTXErr As New ConversionLog
+        Dim logEntry As New ConversionLog
         ' logTemplate must not be Nothing. Only its document number and section are copied,
         ' and DocID is left at its default.
-        _ConvTXErr.DocNumber = logTemplate.DocNumber
-        _ConvTXErr.ConversionSection = logTemplate.ConversionSection
+        logEntry.DocNumber = logTemplate.DocNumber
+        logEntry.ConversionSection = logTemplate.ConversionSection
         ' Type is already a string here, so only the underscore replacement has any effect.
-        _ConvTXErr.Type = Type.ToString.Replace("_", " ")
-        _ConvTXErr.Comment = comment
-        _ConvTXErr.Exception = exception
-        _ConvTXErr.OriginalValue = sourceValue
-        _ConvTXErr.NewValue = newValue
+        logEntry.Type = Type.Replace("_", " ")
+        logEntry.Comment = comment
+        logEntry.Exception = exception
+        logEntry.OriginalValue = sourceValue
+        logEntry.NewValue = newValue
         ' The entry is appended to the caller's list, not stored, so the caller must write the
         ' list itself.
-        _ConvTXErrs.Add(_ConvTXErr)
+        logs.Add(logEntry)
     End Sub
 End Class
