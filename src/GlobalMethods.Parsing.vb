@@ -234,9 +234,9 @@ Partial Public Module GlobalMethods
         Dim result As Boolean = False
 
         If Not String.IsNullOrEmpty(fieldName) Then
-            If sourceText.Equals("T") Or sourceText.Equals("Y") Or sourceText.Equals("True") Or sourceText.Equals("Yes") Or sourceText.ToString.Equals("1") Then
+            If sourceText.Equals("T") Or sourceText.Equals("Y") Or sourceText.Equals("True") Or sourceText.Equals("Yes") Or sourceText.Equals("1") Then
                 result = True
-            ElseIf sourceText.Equals("F") Or sourceText.Equals("N") Or sourceText.Equals("False") Or sourceText.Equals("No") Or sourceText.ToString.Equals("0") Then
+            ElseIf sourceText.Equals("F") Or sourceText.Equals("N") Or sourceText.Equals("False") Or sourceText.Equals("No") Or sourceText.Equals("0") Then
                 result = False
             Else
                 Dim iex As New ArgumentException(String.Format("Invalid " & fieldName & ": " & sourceText & " could not be converted to a valid decimal value."), fieldName)
