@@ -25,7 +25,7 @@ Partial Public Module GlobalMethods
         Dim cmd As New SqlCommand
         cmd.Connection = con
 
-        Dim cmLocal As SqlCommand
+        Dim scanCmd As SqlCommand
         Dim daLocal As SqlDataAdapter
         Dim dt As DataTable
         Dim dt2 As DataTable
@@ -85,14 +85,11 @@ Partial Public Module GlobalMethods
         ' empty string, so a NULL date (sorted first) or an empty table gives an empty string.
         firstDate = cmd.ExecuteScalar & ""
 
-        Dim tmp As String = If(String.IsNullOrEmpty(firstDate), "", DateValue(firstDate).ToShortDateString())
-        Dim space As String = " "
-
         ' DateValue keeps only the date part and TimeValue only the time part, and the two are
         ' rejoined with one space; for example, a stored 1998-03-05 14:07:09 becomes "3/5/1998
         ' 2:07:09 PM" under a US culture. The output follows the current culture's short date and
         ' long time patterns.
-        If Not String.IsNullOrEmpty(firstDate) Then firstDate = tmp & space & TimeValue(firstDate).ToLongTimeString()
+        If Not String.IsNullOrEmpty(firstDate) Then firstDate = DateValue(firstDate).ToShortDateString() & " " & TimeValue(firstDate).ToLongTimeString()
 
         If Not String.IsNullOrEmpty(firstDate) Then
             WriteReportEntry(desc & ": " & firstDate)
@@ -302,15 +299,15 @@ Partial Public Module GlobalMethods
             WriteReportEntry(desc & ":")
             WriteReportEntry("Code      Name")
             For Each dr As Object In dt.Rows
-                Dim txt As String = dr("Name")
-                Dim num As String = dr("Code")
+                Dim instName As String = dr("Name")
+                Dim instCode As String = dr("Code")
                 ' The code is right-padded to 10 characters, the width of "Code" plus the spacing
                 ' before "Name" in the header, so names start in one column; the padding is
                 ' trimmed again for the log entry.
-                num = num.PadRight(10, " ")
+                instCode = instCode.PadRight(10, " ")
 
-                WriteConversionLog(0, String.Empty, Trim(num), txt, String.Empty, String.Empty, desc, ConversionSections.Documents.ToString(), EventType.Record_Balancing.ToString().Replace("_", " "))
-                WriteReportEntry(num & (txt))
+                WriteConversionLog(0, String.Empty, Trim(instCode), instName, String.Empty, String.Empty, desc, ConversionSections.Documents.ToString(), EventType.Record_Balancing.ToString().Replace("_", " "))
+                WriteReportEntry(instCode & instName)
             Next
             WriteReportEntry("")
             mReportWriter.Flush()
@@ -585,28 +582,28 @@ Partial Public Module GlobalMethods
 
         ' One fixed entry with section 0 and "Add Notes", written once after the duplicate
         ' section.
-        WriteConversionLog(0, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, "Conversion Notes", CInt(0), "Add Notes")
+        WriteConversionLog(0, String.Empty, String.Empty, String.Empty, String.Empty, String.Empty, "Conversion Notes", 0, "Add Notes")
 
         status.UpdateMessage("Getting missing doc numbers...", False)
 
         dt2 = New DataTable
         ' A second command on the same connection runs the gap scan query, while the shared
         ' command is kept for the inserts inside the loop.
-        cmLocal = New SqlCommand
-        cmLocal.Connection = con
+        scanCmd = New SqlCommand
+        scanCmd.Connection = con
         SQL = "TRUNCATE TABLE ConvReviewMissingDocsDB"
 
-        cmLocal.CommandText = SQL
+        scanCmd.CommandText = SQL
         ' The gap table is emptied again right before the scan, so it holds only the rows this
         ' pass inserts.
-        cmLocal.ExecuteNonQuery()
+        scanCmd.ExecuteNonQuery()
         ' Sorting by DepartmentID and then DocNumberPadded puts each department's numbers in
         ' padded order; the left join keeps documents that have no matching department row.
         SQL = "SELECT DocID, DocNumber, DepartmentID, RecordDateTime, DeptName, DocNumberPadded FROM Documents " & _
        "LEFT JOIN Departments ON Documents.DepartmentID = Departments.DeptID ORDER BY DepartmentID, DocNumberPadded"
 
-        cmLocal.CommandText = SQL
-        daLocal.SelectCommand = cmLocal
+        scanCmd.CommandText = SQL
+        daLocal.SelectCommand = scanCmd
         ' The adapter fills the whole table before the loop starts, so no reader is left open
         ' while the loop executes inserts on the same connection.
         daLocal.Fill(dt2)
@@ -625,7 +622,7 @@ Partial Public Module GlobalMethods
             ' Rows with an empty document number are counted for progress but not checked for
             ' gaps.
             If Not String.IsNullOrEmpty(missNum) Then
-                Dim drNum = Trim(dr("DocNumberPadded"))
+                Dim paddedNum = Trim(dr("DocNumberPadded"))
 
                 Dim DocID As Integer = Val(dr("DocID") & "")
                 Dim dept As Integer = Val(dr("DepartmentID") & "")
@@ -644,8 +641,8 @@ Partial Public Module GlobalMethods
                 Dim newMissingDocNumber As String = String.Empty
                 Dim digitText As String = String.Empty
                 Dim fixedText As String = String.Empty
-                Dim beginDigits As String = String.Empty
-                Dim fixedDigits As String = String.Empty
+                Dim nextDigitText As String = String.Empty
+                Dim nextFixedText As String = String.Empty
                 Dim lenChars As String
 
                 Try
@@ -661,7 +658,7 @@ Partial Public Module GlobalMethods
                     ElseIf format.Contains("[inc:") Then
                         If format.EndsWith("]") Then
                             lenChars = format.Substring(format.LastIndexOf(":") + 1, format.Length - format.LastIndexOf(":") - 2)
-                            minLeft = Val(lenChars & "")
+                            minLeft = Val(lenChars)
                         End If
                     End If
 
@@ -674,7 +671,7 @@ Partial Public Module GlobalMethods
                         newMissingDocNumber = String.Empty
 
                         'nextnumber is the expected next document number in sequence
-                        nextNumber = getNextDocNumber(con, missNum, drNum, dept)
+                        nextNumber = getNextDocNumber(con, missNum, paddedNum, dept)
 
                         'The expected next doc number must be there.
                         If Not String.IsNullOrEmpty(nextNumber) Then
@@ -684,9 +681,9 @@ Partial Public Module GlobalMethods
                                 ' "AB1023" gives fixed text "AB" and digits "1023", and a next
                                 ' number "AB1027" gives "AB" and "1027".
                                 fixedText = missNum.Substring(0, beginText.Length)
-                                fixedDigits = nextNumber.Substring(0, beginText.Length)
+                                nextFixedText = nextNumber.Substring(0, beginText.Length)
                                 digitText = Strings.Right(missNum, missNum.Length - beginText.Length)
-                                beginDigits = Strings.Right(nextNumber, nextNumber.Length - beginText.Length)
+                                nextDigitText = Strings.Right(nextNumber, nextNumber.Length - beginText.Length)
                             Else
                                 ' Without a prefix, the split point is the last hyphen when one
                                 ' exists: "2020-15" gives fixed text "2020-" and digits "15".
@@ -702,29 +699,29 @@ Partial Public Module GlobalMethods
                                     fixedText = Strings.Left(missNum, missNum.Length - minLeft)
                                 End If
                                 If nextNumber.Contains("-") Then
-                                    fixedDigits = nextNumber.Substring(0, nextNumber.LastIndexOf("-") + 1)
-                                    beginDigits = nextNumber.Substring((nextNumber.LastIndexOf("-") + 1), nextNumber.Length - (nextNumber.LastIndexOf("-") + 1))
+                                    nextFixedText = nextNumber.Substring(0, nextNumber.LastIndexOf("-") + 1)
+                                    nextDigitText = nextNumber.Substring((nextNumber.LastIndexOf("-") + 1), nextNumber.Length - (nextNumber.LastIndexOf("-") + 1))
                                 Else
-                                    beginDigits = Strings.Right(nextNumber, minLeft)
-                                    fixedDigits = Strings.Left(nextNumber, nextNumber.Length - minLeft)
+                                    nextDigitText = Strings.Right(nextNumber, minLeft)
+                                    nextFixedText = Strings.Left(nextNumber, nextNumber.Length - minLeft)
                                 End If
                             End If
 
                             Dim newDigits As Integer = 0
 
                             'If both sets of digits are numbers...
-                            If IsNumeric(digitText) AndAlso IsNumeric(beginDigits) Then
+                            If IsNumeric(digitText) AndAlso IsNumeric(nextDigitText) Then
 
                                 'If the doc number texts are the same and the next digits are more than one above the doc number digits...
-                                If fixedText = fixedDigits AndAlso Val(beginDigits & "") - Val(digitText & "") > 1 Then
+                                If fixedText = nextFixedText AndAlso Val(nextDigitText) - Val(digitText) > 1 Then
 
                                     'increment the doc number digits, start a new doc number (newNum)
-                                    newDigits = Val(digitText & "") + 1
+                                    newDigits = Val(digitText) + 1
                                     ' Only the first missing value is built, by adding one to the
                                     ' numeric part: 1023 gives "1024", so the expected number is
                                     ' "AB1024". The stored next number ("AB1027") shows how far
                                     ' the gap runs, and one review row covers the whole gap.
-                                    newNum = (Val(digitText & "") + 1).ToString
+                                    newNum = (Val(digitText) + 1).ToString
 
                                     If newNum.Length < minLeft Then newNum = newNum.PadLeft(minLeft, "0")
 
