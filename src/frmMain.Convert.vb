@@ -1,6 +1,4 @@
-Imports ConversionStorage.clsGeneral
 Imports System.Data.SqlClient
-Imports ConversionReview.ConvReviewDAL
 Imports System.IO
 Imports System.Drawing.Imaging
 Imports System.Data.Odbc

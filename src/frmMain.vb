@@ -1,6 +1,3 @@
-Imports ConversionReview
-
-Imports DocuPro.Data.Common
 Imports System.Data.SqlClient
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
