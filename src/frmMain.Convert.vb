@@ -13,7 +13,7 @@ Partial Public Class frmMain
         Dim oOdbcConnection As OdbcConnection
         Dim oOleDbConnection As OleDbConnection
 
-        Dim sDestServer As String
+        Dim sSourceServer As String
         Dim sSourceData As String
         Dim sDestSql As String
         Dim sDestDatabase As String
@@ -22,9 +22,9 @@ Partial Public Class frmMain
         Dim sConnectString As String
         Dim sOleConnectString As String
         Dim oConnection As SqlConnection
-        Dim sTemp As String
+        Dim sSql As String
         Dim oCommand As SqlCommand
-        sDestServer = txtSrcServer.Text
+        sSourceServer = txtSrcServer.Text
         sSourceData = txtSrcData.Text
         sDestSql = txtDestSql.Text
         sDestDatabase = txtDestDatabase.Text
@@ -33,7 +33,7 @@ Partial Public Class frmMain
         ' Built by token replacement with Windows authentication. With "SQL01" in txtDestSql and
         ' "Recorder" in txtDestDatabase this gives "Data Source=SQL01;Initial
         ' Catalog=Recorder;Integrated Security=SSPI;". The server name comes from txtDestSql, not
-        ' from sDestServer.
+        ' from sSourceServer.
         sConnectString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", sDestDatabase), "[server]", sDestSql)
 
         oConnection = New SqlConnection(sConnectString)
@@ -56,18 +56,18 @@ Partial Public Class frmMain
         'Building our ConversionKey Lookup table if it doesn't already exist.
         If GlobalMethods.HasConversionTable(oConnection, "ConversionKey") = False Then
 
-            sTemp = String.Empty
+            sSql = String.Empty
             oCommand = New SqlCommand
             oCommand.Connection = oConnection
             ' The table is created only when it is missing. On a rerun the existing table and its
             ' rows are kept as they are.
-            sTemp = "CREATE TABLE ConversionKey ([DocID] int, [DocumentID] varchar(50), [Department] varchar(50), [AttachmentID] varchar(50))"
-            oCommand.CommandText = sTemp
+            sSql = "CREATE TABLE ConversionKey ([DocID] int, [DocumentID] varchar(50), [Department] varchar(50), [AttachmentID] varchar(50))"
+            oCommand.CommandText = sSql
             oCommand.ExecuteNonQuery()
             ' Index names only need to be unique per table, so idxID can be reused on
             ' ConversionLog and ConvReviewMissingDocsDB.
-            sTemp = "CREATE INDEX idxID ON ConversionKey (DocumentID, DocID)"
-            oCommand.CommandText = sTemp
+            sSql = "CREATE INDEX idxID ON ConversionKey (DocumentID, DocID)"
+            oCommand.CommandText = sSql
 
 
             oCommand.ExecuteNonQuery()
@@ -351,7 +351,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' radDb selects the OLE field mappings. Any other choice selects the ODBC mappings.
     ''' </summary>
-    Public Sub SetTestVaribleValues()
+    Public Sub SetTestVariableValues()
         'Sets the test variables based on the connection choice.
         If radDb.Checked = True Then
             SetOLEVariables()
