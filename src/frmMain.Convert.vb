@@ -11,7 +11,6 @@ Partial Public Class frmMain
 
     Public Sub Convert()
         Dim oOdbcConnection As OdbcConnection
-        Dim oOleDbConnection As OleDbConnection
 
         Dim sSourceServer As String
         Dim sSourceData As String
@@ -20,7 +19,6 @@ Partial Public Class frmMain
         Dim logFolder As String
         Dim sSourceFiles As String
         Dim sConnectString As String
-        Dim sOleConnectString As String
         Dim oConnection As SqlConnection
         Dim sSql As String
         Dim oCommand As SqlCommand
@@ -51,7 +49,6 @@ Partial Public Class frmMain
         ' The ODBC text driver treats the folder given in dbq as the database and each text file
         ' in it as a table. The driver name must match the installed driver name exactly.
         oOdbcConnection.ConnectionString = "Driver={Microsoft Text-Treiber (*.txt; *.csv)};dbq=" & sSourceFiles
-        sOleConnectString = "Provider=SQLOLEDB.1;Persist Security Info=False;Integrated Security=SSPI;Initial Catalog=[database];Data Source=[server];"
 
         'Building our ConversionKey Lookup table if it doesn't already exist.
         If GlobalMethods.HasConversionTable(oConnection, "ConversionKey") = False Then
@@ -333,9 +330,6 @@ Partial Public Class frmMain
         SetFormState(True)
 
         'release the connections to the database
-        If Not IsNothing(oOleDbConnection) Then
-        End If
-
         ' Only the ODBC source and the SQL Server connection are ever opened in this method, so
         ' only those two are closed here.
         If Not IsNothing(oOdbcConnection) Then
