@@ -1,6 +1,4 @@
-Imports ConversionStorage.clsGeneral
 Imports System.Data.SqlClient
-Imports ConversionReview.ConvReviewDAL
 Imports System.IO
 Imports System.Drawing.Imaging
 Imports System.Data.Odbc
@@ -13,20 +11,18 @@ Partial Public Class frmMain
 
     Public Sub Convert()
         Dim oOdbcConnection As OdbcConnection
-        Dim oOleDbConnection As OleDbConnection
 
-        Dim sDestServer As String
+        Dim sSourceServer As String
         Dim sSourceData As String
         Dim sDestSql As String
         Dim sDestDatabase As String
         Dim logFolder As String
         Dim sSourceFiles As String
         Dim sConnectString As String
-        Dim sOleConnectString As String
         Dim oConnection As SqlConnection
-        Dim sTemp As String
+        Dim sSql As String
         Dim oCommand As SqlCommand
-        sDestServer = txtSrcServer.Text
+        sSourceServer = txtSrcServer.Text
         sSourceData = txtSrcData.Text
         sDestSql = txtDestSql.Text
         sDestDatabase = txtDestDatabase.Text
@@ -35,7 +31,7 @@ Partial Public Class frmMain
         ' Built by token replacement with Windows authentication. With "SQL01" in txtDestSql and
         ' "Recorder" in txtDestDatabase this gives "Data Source=SQL01;Initial
         ' Catalog=Recorder;Integrated Security=SSPI;". The server name comes from txtDestSql, not
-        ' from sDestServer.
+        ' from sSourceServer.
         sConnectString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", sDestDatabase), "[server]", sDestSql)
 
         oConnection = New SqlConnection(sConnectString)
@@ -53,23 +49,22 @@ Partial Public Class frmMain
         ' The ODBC text driver treats the folder given in dbq as the database and each text file
         ' in it as a table. The driver name must match the installed driver name exactly.
         oOdbcConnection.ConnectionString = "Driver={Microsoft Text-Treiber (*.txt; *.csv)};dbq=" & sSourceFiles
-        sOleConnectString = "Provider=SQLOLEDB.1;Persist Security Info=False;Integrated Security=SSPI;Initial Catalog=[database];Data Source=[server];"
 
         'Building our ConversionKey Lookup table if it doesn't already exist.
         If GlobalMethods.HasConversionTable(oConnection, "ConversionKey") = False Then
 
-            sTemp = String.Empty
+            sSql = String.Empty
             oCommand = New SqlCommand
             oCommand.Connection = oConnection
             ' The table is created only when it is missing. On a rerun the existing table and its
             ' rows are kept as they are.
-            sTemp = "CREATE TABLE ConversionKey ([DocID] int, [DocumentID] varchar(50), [Department] varchar(50), [AttachmentID] varchar(50))"
-            oCommand.CommandText = sTemp
+            sSql = "CREATE TABLE ConversionKey ([DocID] int, [DocumentID] varchar(50), [Department] varchar(50), [AttachmentID] varchar(50))"
+            oCommand.CommandText = sSql
             oCommand.ExecuteNonQuery()
             ' Index names only need to be unique per table, so idxID can be reused on
             ' ConversionLog and ConvReviewMissingDocsDB.
-            sTemp = "CREATE INDEX idxID ON ConversionKey (DocumentID, DocID)"
-            oCommand.CommandText = sTemp
+            sSql = "CREATE INDEX idxID ON ConversionKey (DocumentID, DocID)"
+            oCommand.CommandText = sSql
 
 
             oCommand.ExecuteNonQuery()
@@ -335,9 +330,6 @@ Partial Public Class frmMain
         SetFormState(True)
 
         'release the connections to the database
-        If Not IsNothing(oOleDbConnection) Then
-        End If
-
         ' Only the ODBC source and the SQL Server connection are ever opened in this method, so
         ' only those two are closed here.
         If Not IsNothing(oOdbcConnection) Then
@@ -353,7 +345,7 @@ Partial Public Class frmMain
     ''' <summary>
     ''' radDb selects the OLE field mappings. Any other choice selects the ODBC mappings.
     ''' </summary>
-    Public Sub SetTestVaribleValues()
+    Public Sub SetTestVariableValues()
         'Sets the test variables based on the connection choice.
         If radDb.Checked = True Then
             SetOLEVariables()
