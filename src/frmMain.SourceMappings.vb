@@ -2,7 +2,6 @@ Imports System.Data.OleDb
 Imports System.Data.Odbc
 Imports System.IO
 Imports ConversionStorage
-Imports ConversionReview
 
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
