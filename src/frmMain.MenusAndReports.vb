@@ -221,7 +221,6 @@ Partial Public Class frmMain
         Dim con As New SqlConnection
         Dim database$, sqlserv$, constr$, logFolder$
         Dim com As New SqlCommand
-        Dim status As Status
 
         sqlserv = txtDestSql.Text
         database = txtDestDatabase.Text
@@ -235,8 +234,7 @@ Partial Public Class frmMain
 
         Try
         Cursor = Cursors.WaitCursor
-        status = New Status(0)
-        DoConversionReport(con, logFolder, status)
+        DoConversionReport(con, logFolder, New Status(0))
         Finally
         Cursor = Cursors.Default
 
@@ -253,7 +251,6 @@ Partial Public Class frmMain
         Dim con As New SqlConnection
         Dim database$, sqlserv$, constr$
         Dim com As New SqlCommand
-        Dim status As Status
 
         sqlserv = txtDestSql.Text
         database = txtDestDatabase.Text
@@ -270,8 +267,7 @@ Partial Public Class frmMain
 
         Try
         Cursor = Cursors.WaitCursor
-        status = New Status(0)
-        FindDocumentsWithoutImages(con, status)
+        FindDocumentsWithoutImages(con, New Status(0))
         Finally
         Cursor = Cursors.Default
 
