@@ -124,7 +124,6 @@ Partial Public Class frmMain
 
         Dim con As New SqlConnection
         Dim database$, sqlserv$, constr$, logFolder$
-        Dim com As New SqlCommand
 
         sqlserv = txtDestSql.Text
         database = txtDestDatabase.Text
@@ -161,7 +160,6 @@ Partial Public Class frmMain
     Public Sub CreateMarriageLicenseReport()
         Dim con As New SqlConnection
         Dim database$, sqlserv$, constr$, logFolder$
-        Dim com As New SqlCommand
 
         sqlserv = txtDestSql.Text
         database = txtDestDatabase.Text
@@ -190,7 +188,6 @@ Partial Public Class frmMain
 
         Dim con As New SqlConnection
         Dim database$, sqlserv$, constr$, logFolder$
-        Dim com As New SqlCommand
 
         sqlserv = txtDestSql.Text
         database = txtDestDatabase.Text
@@ -220,7 +217,6 @@ Partial Public Class frmMain
 
         Dim con As New SqlConnection
         Dim database$, sqlserv$, constr$, logFolder$
-        Dim com As New SqlCommand
 
         sqlserv = txtDestSql.Text
         database = txtDestDatabase.Text
@@ -250,7 +246,6 @@ Partial Public Class frmMain
 
         Dim con As New SqlConnection
         Dim database$, sqlserv$, constr$
-        Dim com As New SqlCommand
 
         sqlserv = txtDestSql.Text
         database = txtDestDatabase.Text
