@@ -124,7 +124,6 @@ Partial Public Class frmMain
 
         Dim con As New SqlConnection
         Dim database$, sqlserv$, constr$, logFolder$
-        Dim com As New SqlCommand
 
         sqlserv = txtDestSql.Text
         database = txtDestDatabase.Text
@@ -161,7 +160,6 @@ Partial Public Class frmMain
     Public Sub CreateMarriageLicenseReport()
         Dim con As New SqlConnection
         Dim database$, sqlserv$, constr$, logFolder$
-        Dim com As New SqlCommand
 
         sqlserv = txtDestSql.Text
         database = txtDestDatabase.Text
@@ -190,7 +188,6 @@ Partial Public Class frmMain
 
         Dim con As New SqlConnection
         Dim database$, sqlserv$, constr$, logFolder$
-        Dim com As New SqlCommand
 
         sqlserv = txtDestSql.Text
         database = txtDestDatabase.Text
@@ -220,8 +217,6 @@ Partial Public Class frmMain
 
         Dim con As New SqlConnection
         Dim database$, sqlserv$, constr$, logFolder$
-        Dim com As New SqlCommand
-        Dim status As Status
 
         sqlserv = txtDestSql.Text
         database = txtDestDatabase.Text
@@ -235,8 +230,7 @@ Partial Public Class frmMain
 
         Try
         Cursor = Cursors.WaitCursor
-        status = New Status(0)
-        DoConversionReport(con, logFolder, status)
+        DoConversionReport(con, logFolder, New Status(0))
         Finally
         Cursor = Cursors.Default
 
@@ -252,8 +246,6 @@ Partial Public Class frmMain
 
         Dim con As New SqlConnection
         Dim database$, sqlserv$, constr$
-        Dim com As New SqlCommand
-        Dim status As Status
 
         sqlserv = txtDestSql.Text
         database = txtDestDatabase.Text
@@ -270,8 +262,7 @@ Partial Public Class frmMain
 
         Try
         Cursor = Cursors.WaitCursor
-        status = New Status(0)
-        FindDocumentsWithoutImages(con, status)
+        FindDocumentsWithoutImages(con, New Status(0))
         Finally
         Cursor = Cursors.Default
 
