@@ -1,9 +1,7 @@
 Imports System.Xml.XPath
 Imports System.Data.SqlClient
-Imports ConversionStorage.DataController.DAL
 Imports ConversionStorage.Domain
 Imports ConversionStorage.DataController
-Imports ConversionReview
 Imports DocuProSecUtil
 Partial Module modMain
 

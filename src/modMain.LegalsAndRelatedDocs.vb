@@ -1,10 +1,7 @@
 Imports ConversionStorage
 Imports ConversionStorage.Domain
 Imports Domain = ConversionStorage.Domain
-Imports ConversionStorage.Enumerations
-Imports Enumerations = ConversionStorage.Enumerations
 Imports System.Math
-Imports ConversionStorage.Daos
 Imports System.Security.Cryptography
 
 Partial Module modMain

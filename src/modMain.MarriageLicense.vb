@@ -2,7 +2,6 @@ Imports System.Data.SqlClient
 Imports System.IO
 Imports ConversionStorage.DataController
 Imports ConversionStorage.Domain
-Imports DocuProSecUtil.DapsSecurity
 
 Partial Module modMain
 

@@ -6,16 +6,12 @@ Imports ConversionStorage.Domain
 Imports ConversionStorage.DataController
 Imports System.IO
 Imports System.Drawing.Imaging
-Imports System.Data.Entity
 Imports System.Data.SqlClient
 
-Imports MO = Microsoft.Office.Interop
 Imports System.Data.Common
 Imports System.Data.Odbc
 Imports System.Data.OleDb
-Imports ConversionReview.DomainModel
 Imports System.Runtime.CompilerServices
-Imports DocProSecUtil
 
 Partial Module modMain
 

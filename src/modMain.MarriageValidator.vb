@@ -4,7 +4,6 @@ Imports System.Data.OleDb
 Imports System.Data.SqlClient
 
 Imports BrilaLio.GlobalMethods
-Imports DocuProSecUtil.HashWrapper
 Imports System.IO.Directory
 
 Partial Module modMain

@@ -1,10 +1,8 @@
 Imports ConversionStorage
 Imports ConversionStorage.Domain
-Imports ConversionStorage.Domain.ValueObject
 Imports DocuProSecUtil
 Imports System.Security.AccessControl
 Imports System.Text.RegularExpressions.Regex
-Imports ConversionReview
 Imports System.Data.SqlClient
 
 Partial Module modMain
