@@ -31,8 +31,8 @@ Partial Module modMain
         Dim arlBrideParents As List(Of MarriagePartyParent) = New List(Of MarriagePartyParent)
         Dim brideData As ConversionStorage.Domain.MarriageParty
         Dim brideValidator As MarriagePartiesValidator
-        Dim groomPartyValidator As PartiesValidator
-        Dim groomPartyItemData As ConversionStorage.Domain.Party
+        Dim grantorValidator As PartiesValidator
+        Dim grantor As ConversionStorage.Domain.Party
 
         Try
             brideValidator = New MarriagePartiesValidator
@@ -135,7 +135,7 @@ Partial Module modMain
             If dataMode = "Update Records" Then
                 ' The existing record is looked up by license ID, and the validated values are
                 ' merged into it.
-                Dim mp As ConversionStorage.Domain.MarriageParty = ConversionStorage.DataController.MarriageParty.GetMarriageParty(licenseId, 2)
+                Dim mp As ConversionStorage.Domain.MarriageParty = ConversionStorage.DataController.MarriageParty.GetMarriageParty(licenseId, MarriagePartiesValidator.Type.Bride)
                 'Update existing record
                 mp = UpdateExistingMarriagePartyFields(mp, brideData)
                 'Store Back
@@ -154,31 +154,31 @@ Partial Module modMain
             sPartyFullName = CStr(GetDataField(dataReader, marriagePartyFullNameField))
             ' This exit comes after the marriage party has already been stored or updated. A blank
             ' full name still leaves that record in place but adds no grantor entry.
-            If String.IsNullOrEmpty(CStr(sPartyFullName)) Then
+            If String.IsNullOrEmpty(sPartyFullName) Then
                 'skip further processing if the full name is empty
                 Exit Sub
             End If
 
             'add applicant information
-            groomPartyValidator = New PartiesValidator()
+            grantorValidator = New PartiesValidator()
 
             'set the FullName
-            groomPartyValidator.setPartyName(CStr(GetDataField(dataReader, marriagePartyFullNameField)), logsList, logTemplate)
+            grantorValidator.setPartyName(CStr(GetDataField(dataReader, marriagePartyFullNameField)), logsList, logTemplate)
 
             ' The first applicant is always sort order 1 and a grantor on the document.
-            groomPartyValidator.setSortOrder(1, logsList, logTemplate)
-            groomPartyValidator.setPartyType(PartiesValidator.PartyType.Grantor)
+            grantorValidator.setSortOrder(1, logsList, logTemplate)
+            grantorValidator.setPartyType(PartiesValidator.PartyType.Grantor)
 
             'set ref id for party 1 number...bride will always be party #1.
-            groomPartyValidator.setDocID(iDocID)
+            grantorValidator.setDocID(iDocID)
 
-            groomPartyItemData = New Party
-            groomPartyItemData = groomPartyValidator.Validate()
+            grantor = New Party
+            grantor = grantorValidator.Validate()
 
             ' Validate can return Nothing, and then no grantor entry is stored and nothing more is
             ' logged here.
-            If Not groomPartyItemData Is Nothing Then
-                Parties.StoreParty(groomPartyItemData)
+            If Not grantor Is Nothing Then
+                Parties.StoreParty(grantor)
             End If
 
 

@@ -18,16 +18,15 @@ Partial Module modMain
                                     licenseId As Integer?, dataMode As String)
         Dim partyParent As New List(Of ConversionStorage.Domain.MarriagePartyParent)
         Dim voluntarilyContributed As String
-        Dim p1 As ConversionStorage.Domain.MarriageParty
+        Dim groomData As ConversionStorage.Domain.MarriageParty
         Dim marriagePartyValidator As MarriagePartiesValidator
         Dim partyId As Integer
         Dim proofDescription As String
         Dim stateName As String
         Dim birthStateId As Integer
-        Dim p2 As ConversionStorage.Domain.MarriageParty
+        Dim existingParty As ConversionStorage.Domain.MarriageParty
         Dim partiesValidator As PartiesValidator
         Dim grantee As ConversionStorage.Domain.Party
-        Dim myException As Exception
         Dim currentLog As ConversionStorage.Domain.ConversionLog
         Try
             ''parties & Marriage Parties
@@ -122,18 +121,18 @@ Partial Module modMain
             marriagePartyValidator.setDelinquentSupport(GetDataFieldAsBoolean(dataReader, marriageParty2DelinquentSupportField, logsList, logTemplate), logsList, logTemplate)
             marriagePartyValidator.setDivorcedLast30(GetDataFieldAsBoolean(dataReader, marriageParty2DivorcedLast30Field, logsList, logTemplate), logsList, logTemplate)
 
-            p1 = New ConversionStorage.Domain.MarriageParty
-            p1 = marriagePartyValidator.Validate()
+            groomData = New ConversionStorage.Domain.MarriageParty
+            groomData = marriagePartyValidator.Validate()
             partyId = 0
             ' Only the exact text "Update Records" selects an update of the existing row; any
             ' other mode inserts a new row.
             If dataMode = "Update Records" Then
-                p2 = ConversionStorage.DataController.MarriageParty.GetMarriageParty(licenseId, 1)
-                p2 = UpdateExistingMarriagePartyFields(p2, p1)
-                ConversionStorage.DataController.MarriageParty.UpdateMarriageParty(p2)
-                partyId = p2.ID
+                existingParty = ConversionStorage.DataController.MarriageParty.GetMarriageParty(licenseId, MarriagePartiesValidator.Type.Groom)
+                existingParty = UpdateExistingMarriagePartyFields(existingParty, groomData)
+                ConversionStorage.DataController.MarriageParty.UpdateMarriageParty(existingParty)
+                partyId = existingParty.ID
             Else
-                ConversionStorage.DataController.MarriageParty.StoreMarriageParty(p1)
+                ConversionStorage.DataController.MarriageParty.StoreMarriageParty(groomData)
                 ' The new id is read right after the insert, so no other insert on this connection
                 ' may come between these two calls.
                 partyId = GetNewRecordID(sqlDestConnection, "MarriageParties")
@@ -159,13 +158,12 @@ Partial Module modMain
             ' The error is logged with its message only and is not rethrown, so the caller goes on
             ' with the next record. Steps that already ran, such as storing the marriage party,
             ' are not undone here.
-            myException = exception
             currentLog = New ConversionStorage.Domain.ConversionLog
             currentLog.DocID = iDocID
             currentLog.DocNumber = docNumToLog
             currentLog.OriginalValue = String.Empty
             currentLog.NewValue = String.Empty
-            currentLog.Exception = myException.Message
+            currentLog.Exception = exception.Message
             currentLog.InnerException = String.Empty
             currentLog.Comment = "Exception occurred writing marriage groom/party two record"
             currentLog.ConversionSection = GlobalMethods.ConversionSections.Parties.ToString
