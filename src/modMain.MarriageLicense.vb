@@ -45,7 +45,7 @@ Partial Module modMain
         Dim blnNoRecordedDate As Boolean
 
         ' This is the recorded docDate
-        Dim NoRecordedDate As DateTime
+        Dim recordedDate As DateTime
 
         Dim sourceDate As DateTime
 
@@ -83,7 +83,7 @@ Partial Module modMain
             ' so set it before each new step.
             errorField = "recDate"
             blnNoRecordedDate = True
-            NoRecordedDate = DEFAULT_DATE_TIME
+            recordedDate = DEFAULT_DATE_TIME
             sourceDate = DEFAULT_DATE
 
             ' blnNoRecordedDate is cleared before the date conversion runs. If only the conversion
@@ -93,14 +93,14 @@ Partial Module modMain
                 Dim tempRecordedDate As String = GlobalMethods.GetDataField(dataReader, marriageRecordedDateField)
                 If Not String.IsNullOrEmpty(tempRecordedDate) Then
                     blnNoRecordedDate = False
-                    NoRecordedDate = GlobalMethods.GetDataFieldAsDateTime(dataReader, marriageRecordedDateField, logsList, logEntry)
+                    recordedDate = GlobalMethods.GetDataFieldAsDateTime(dataReader, marriageRecordedDateField, logsList, logEntry)
                 End If
             Catch ex As Exception
 
             End Try
 
             ' Handle recording document date
-            docsValidator.setRecordingDateTime(NoRecordedDate, DEFAULT_DATE_TIME, logsList, logEntry)
+            docsValidator.setRecordingDateTime(recordedDate, DEFAULT_DATE_TIME, logsList, logEntry)
 
             ' Handle marriage date now as document date
             ' and filing date as recorded date. This is done internally
@@ -167,8 +167,8 @@ Partial Module modMain
             ' A blank value for the volume
             Dim strBlank As String = ""
 
-            Dim strBookField As String
-            strBookField = GlobalMethods.GetDataField(dataReader, marriageDocPageField)
+            Dim strPageField As String
+            strPageField = GlobalMethods.GetDataField(dataReader, marriageDocPageField)
             Dim tempVolCert As String = GlobalMethods.GetDataField(dataReader, marriageDocVolField)
 
             ' blnImportMarriageDocuments is set to True just above, so the first branch is the one
@@ -176,14 +176,14 @@ Partial Module modMain
             If blnImportMarriageDocuments Then
                 ' Book and page are set only when one of the two fields has a value. The volume
                 ' field goes to Book and the page field to Page, while the volume is set to blank.
-                If (Not String.IsNullOrEmpty(tempVolCert)) Or (Not String.IsNullOrEmpty(strBookField)) Then
+                If (Not String.IsNullOrEmpty(tempVolCert)) Or (Not String.IsNullOrEmpty(strPageField)) Then
                     docsValidator.setBook(tempVolCert, logsList, logEntry)
-                    docsValidator.setPage(strBookField, logsList, logEntry)
+                    docsValidator.setPage(strPageField, logsList, logEntry)
                     docsValidator.setVolume(strBlank, logsList, logEntry)
                 End If
             Else
                 docsValidator.setBook(strBlank, logsList, logEntry)
-                docsValidator.setPage(strBookField, logsList, logEntry)
+                docsValidator.setPage(strPageField, logsList, logEntry)
             End If
 
 
@@ -273,7 +273,7 @@ Partial Module modMain
                     ConversionStorage.DataController.DocumentInstruments.StoreDocumentInstrument(newDocInstrument)
 
                     ' Insert a record into the REM tables to signify that the record has returned.
-                    Call GlobalMethods.InsertEventLogs(sqlDestConnection, DocID, docNumber, 1, 0)
+                    Call GlobalMethods.InsertEventLogs(sqlDestConnection, DocID, docNumber, GlobalMethods.EventLogsType.Add_Document, 0)
                 End If
             End If
 
