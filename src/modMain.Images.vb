@@ -19,7 +19,7 @@ Partial Module modMain
         Dim adapterSrc As Object
         Dim imagesControlTable As String = String.Empty
         Dim deptList = frmMain.cboDeptImageList.Text
-        Dim sError As String
+        Dim sSQL As String
         Dim errStatus As Status
         Dim iPages, iImageCounterDocNums As Integer
         Dim conversionLog As New List(Of ConversionLog)
@@ -57,8 +57,8 @@ Partial Module modMain
         End If
 
         'write the image control query
-        sError = "SELECT OptionValue FROM Options WHERE OptionKey = 'resource_path'"
-        sqlWorkCmd.CommandText = sError
+        sSQL = "SELECT OptionValue FROM Options WHERE OptionKey = 'resource_path'"
+        sqlWorkCmd.CommandText = sSQL
 
         ' A missing resource_path option gives just "\Images\", because the null result is joined
         ' as an empty string.
@@ -67,25 +67,25 @@ Partial Module modMain
         imagesControlTable = imagesTable
 
         'write the query
-        sError = "SELECT * FROM " & imagesControlTable
+        sSQL = "SELECT * FROM " & imagesControlTable
 
-        cmdCounter.CommandText = sError
+        cmdSrc.CommandText = sSQL
 
         ' Otherwise the whole table is loaded only to count its rows. The reader below still runs
         ' its own query.
         If Deployment.Application.ApplicationDeployment.IsNetworkDeployed = True Or
            frmMain.chkDataTable.Checked = False Then
 
-            sError = "SELECT COUNT(*) FROM " & imagesControlTable
-            cmdSrc.CommandText = sError
+            sSQL = "SELECT COUNT(*) FROM " & imagesControlTable
+            cmdCounter.CommandText = sSQL
 
             ' Val turns a null or non-numeric count into 0.
-            iPages = Val(cmdSrc.ExecuteScalar & "")
+            iPages = Val(cmdCounter.ExecuteScalar & "")
 
         Else
 
             'turn datatable into data adapter
-            adapterSrc.SelectCommand = cmdCounter
+            adapterSrc.SelectCommand = cmdSrc
             adapterSrc.SelectCommand.CommandTimeout = 0
 
             adapterSrc.Fill(dtDataTable)
@@ -94,7 +94,7 @@ Partial Module modMain
         End If
 
         errStatus = New Status(iPages)
-        Dim dr As OdbcDataReader = cmdCounter.executeReader
+        Dim dr As OdbcDataReader = cmdSrc.executeReader
 
         'read image control table
         While dr.Read = True And frmMain.CheckBoxCancel.Checked = False
@@ -113,7 +113,7 @@ Partial Module modMain
         End While
 
         dr.Close()
-        cmdCounter.Dispose()
+        cmdSrc.Dispose()
         sqlWorkCmd.Dispose()
     End Sub
     ''' <summary>
@@ -140,11 +140,11 @@ Partial Module modMain
             sImageFullPath = String.Empty
             Dim propertyType As String = ""
             Dim ssDocVolume As String
-            Dim vol As String
+            Dim sDocPage As String
             'setup the book and volume information
 
             ssDocVolume = GetDataField(dataReader, docVolField)
-            vol = GetDataField(dataReader, docPageField)
+            sDocPage = GetDataField(dataReader, docPageField)
 
             ' Rows whose document number did not give a positive ID are skipped with no log entry.
             If iDocID > 0 Then
@@ -230,15 +230,15 @@ Partial Module modMain
                     ' For example, volume "12" and page "345" give folder "0012\" and file
                     ' "00120345_0001.tif".
                     ssDocVolume = ssDocVolume.PadLeft(4, "0"c)
-                    vol = vol.PadLeft(4, "0"c)
+                    sDocPage = sDocPage.PadLeft(4, "0"c)
 
                     sImageFullPath = srcPath + "\" + ssDocVolume + "\"
-                    sImageFile = ssDocVolume + vol + "_0001.tif"
+                    sImageFile = ssDocVolume + sDocPage + "_0001.tif"
 
                     If File.Exists(sImageFullPath + sImageFile) Then
                         'JIRA THEM-333
                         'Add the code to multiple pages
-                        frmMain.WriteLogEntry("No Image File Name (ImageKey) for Doc#: " & sDocNum & " Linking by Vol/Page Book/Vol/Page: " & propertyType & "/" & ssDocVolume & "/" & vol)
+                        frmMain.WriteLogEntry("No Image File Name (ImageKey) for Doc#: " & sDocNum & " Linking by Vol/Page Book/Vol/Page: " & propertyType & "/" & ssDocVolume & "/" & sDocPage)
 
                         If String.IsNullOrEmpty(numPages) Then
                             frmMain.WriteLogEntry("    Num Pages has no value: " + numPages)
@@ -257,7 +257,7 @@ Partial Module modMain
                                         Dim strCurrentPage As String = ""
 
                                         'create the image name
-                                        intNumPage = Val(vol) 'set Page number before creating the page number
+                                        intNumPage = Val(sDocPage) 'set Page number before creating the page number
                                         ' Names are added only for the pages after the first, and
                                         ' each is joined with "!". For example, page "0345" with 3
                                         ' pages adds "00120346_0001.tif" and "00120347_0001.tif".
@@ -269,7 +269,7 @@ Partial Module modMain
                                             sImageFile += "!" + ssDocVolume + strCurrentPage + "_0001.tif" 'variable is filled with full image path and file name
                                         Next
                                     Catch ex As Exception
-                                        frmMain.WriteLogEntry("    Page not Numeric Page: " + vol)
+                                        frmMain.WriteLogEntry("    Page not Numeric Page: " + sDocPage)
                                     End Try
                                 End If
                             Catch ex As Exception
@@ -349,7 +349,7 @@ Partial Module modMain
                         If Deployment.Application.ApplicationDeployment.IsNetworkDeployed Then
                             If bIsTaxDocument Then
                                 'JIRA THEM-333 add the images for tax image
-                                frmMain.WriteLogEntry("No Image File Name (ImageKey) for Doc#: " & sDocNum & " Linking by Vol/Page Book/Vol/Page: " & propertyType & "/" & ssDocVolume & "/" & vol)
+                                frmMain.WriteLogEntry("No Image File Name (ImageKey) for Doc#: " & sDocNum & " Linking by Vol/Page Book/Vol/Page: " & propertyType & "/" & ssDocVolume & "/" & sDocPage)
                             Else
                                 Call logsList.Add(ConversionLogWriter.CreateLogEntry(log, "Missing image File", Nothing, sImageFullPath,
                                     sImageFile, GlobalMethods.EventType.File_Not_Found))
