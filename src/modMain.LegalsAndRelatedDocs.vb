@@ -173,7 +173,7 @@ Partial Module modMain
     ''' rows already processed stay stored.
     ''' </summary>
     Public Sub ConvertRelatedDocs(ByVal conSrc As Object, ByVal sqlDestConnection As SqlClient.SqlConnection)
-        Dim ldr As Object
+        Dim srcCommand As Object
 
         Dim da As Object
         Dim dt As New DataTable
@@ -187,28 +187,28 @@ Partial Module modMain
         ' The radDb option picks OleDb; otherwise ODBC is used. Both use conSrc, so the connection
         ' type must match the option.
         If frmMain.radDb.Checked Then
-            ldr = New OleDb.OleDbCommand
+            srcCommand = New OleDb.OleDbCommand
             da = New OleDb.OleDbDataAdapter
         Else
-            ldr = New Odbc.OdbcCommand
+            srcCommand = New Odbc.OdbcCommand
             da = New Odbc.OdbcDataAdapter
         End If
 
         tableName = relatedDocsTable
 
-        ldr.Connection = conSrc
+        srcCommand.Connection = conSrc
 
         sqlDestCommand.Connection = sqlDestConnection
 
         SQL = "SELECT * FROM " & tableName
-        ldr.CommandText = SQL
-        da.SelectCommand = ldr
+        srcCommand.CommandText = SQL
+        da.SelectCommand = srcCommand
         da.Fill(dt)
         recCount = dt.Rows.Count
 
         status = New Status(recCount)
         If frmMain.radDb.Checked Then
-            Dim dataReader As OleDb.OleDbDataReader = ldr.executeReader()
+            Dim dataReader As OleDb.OleDbDataReader = srcCommand.executeReader()
 
             While dataReader.Read() And Not frmMain.CheckBoxCancel.Checked
                 status.incrementCount()
@@ -218,7 +218,7 @@ Partial Module modMain
 
             dataReader.Close()
         Else
-            Dim dataReader As Odbc.OdbcDataReader = ldr.executeReader()
+            Dim dataReader As Odbc.OdbcDataReader = srcCommand.executeReader()
 
             While dataReader.Read() And Not frmMain.CheckBoxCancel.Checked
                 status.incrementCount()
@@ -231,7 +231,7 @@ Partial Module modMain
 
 
         sqlDestCommand.Dispose()
-        ldr.Dispose()
+        srcCommand.Dispose()
 
     End Sub
 
@@ -241,7 +241,7 @@ Partial Module modMain
     ''' </summary>
     Public Sub ProcessRelatedDocs(ByVal dataReader As Object, ByVal sqlDestconnection As SqlClient.SqlConnection, ByVal status As Status)
         Dim conversionLogs As New List(Of ConversionStorage.Domain.ConversionLog)
-        Dim docNum As Integer = 0
+        Dim docID As Integer = 0
         Dim docKey As String = String.Empty
         Dim relatedDocID As Integer = 0
 
@@ -253,15 +253,15 @@ Partial Module modMain
             status.UpdateStatus("Converting related documents for doc key " & docKey, False)
             ' The key is resolved to the destination document ID, which serves as both the doc ID
             ' and the document.
-            docNum = GlobalMethods.GetKeyId(sqlDestconnection, docKey)
+            docID = GlobalMethods.GetKeyId(sqlDestconnection, docKey)
 
             Dim book As String
             Dim page As String
             Dim year As String
             Dim num As String
 
-            relatedDocValidator.setDocID(docNum)
-            relatedDocValidator.setDocID(docNum)
+            relatedDocValidator.setDocID(docID)
+            relatedDocValidator.setDocID(docID)
             num = GlobalMethods.GetDataField(dataReader, relatedDocNumField)
             year = GlobalMethods.GetDataField(dataReader, relatedDocYearField)
             If Not String.IsNullOrWhiteSpace(year) Then
@@ -306,7 +306,7 @@ Partial Module modMain
             Dim errLog As New ConversionLog
 
             ' The doc ID is 0 if the exception happened before the key was resolved.
-            errLog.DocID = docNum
+            errLog.DocID = docID
             errLog.DocNumber = "Unknown"
             errLog.OriginalValue = String.Empty
             errLog.NewValue = String.Empty
@@ -316,8 +316,7 @@ Partial Module modMain
             errLog.ConversionSection = GlobalMethods.ConversionSections.Related.ToString
             errLog.Type = GlobalMethods.EventType.Exception.ToString
 
-            Dim log As ConversionLog = errLog
-            conversionLogs.Add(log)
+            conversionLogs.Add(errLog)
 
         End Try
 
@@ -333,7 +332,7 @@ Partial Module modMain
     ''' </summary>
     Public Sub ConvertMarriageLicenses(ByVal conSrc As Object, ByVal sqlDestConnection As SqlClient.SqlConnection)
         Dim dataReader As Odbc.OdbcDataReader
-        Dim conSrtSrc As Object
+        Dim srcCommand As Object
         Dim countCmd As Object
         Dim da As Object
         Dim dt As New DataTable
@@ -345,13 +344,13 @@ Partial Module modMain
         Dim recCount As Integer = 0
         Dim SQL As String
 
-        conSrtSrc = New Odbc.OdbcCommand
+        srcCommand = New Odbc.OdbcCommand
         countCmd = New Odbc.OdbcCommand
         da = New Odbc.OdbcDataAdapter
         tableName = marriageLicensesTable
         Dim conversionLogs As New List(Of ConversionStorage.Domain.ConversionLog)
 
-        conSrtSrc.Connection = conSrc
+        srcCommand.Connection = conSrc
         countCmd.Connection = conSrc
         sqlDestCommand.Connection = sqlDestConnection
 
@@ -376,7 +375,7 @@ Partial Module modMain
         Dim sourceRootFolder As String = sqlDestCommand.ExecuteScalar() & "\Images\"
 
         SQL = "SELECT * FROM " & tableName
-        conSrtSrc.CommandText = SQL
+        srcCommand.CommandText = SQL
 
         ' When network deployed, or when the data table option is off, a COUNT(*) query avoids
         ' loading the whole table just to size the progress display.
@@ -386,7 +385,7 @@ Partial Module modMain
             ' Val of an empty string gives 0, so a null count yields 0.
             recCount = Val(countCmd.ExecuteScalar & "")
         Else
-            da.SelectCommand = conSrtSrc
+            da.SelectCommand = srcCommand
             ' A timeout of 0 lets the full-table fill run without a time limit.
             da.SelectCommand.CommandTimeout = 0
 
@@ -396,7 +395,7 @@ Partial Module modMain
 
         status = New Status(recCount)
 
-        dataReader = conSrtSrc.executeReader()
+        dataReader = srcCommand.executeReader()
 
         While dataReader.Read() And Not frmMain.CheckBoxCancel.Checked
             status.incrementCount()
@@ -406,7 +405,7 @@ Partial Module modMain
 
         dataReader.Close()
 
-        conSrtSrc.Dispose()
+        srcCommand.Dispose()
 
         sqlDestCommand.Dispose()
 
