@@ -128,8 +128,7 @@ Partial Module modMain
             conversionLogItem.Comment = "Exception occurred writing marriage witness data"
             conversionLogItem.ConversionSection = GlobalMethods.ConversionSections.Parties.ToString()
             conversionLogItem.Type = GlobalMethods.EventType.Exception.ToString()
-            Dim log As ConversionLog = conversionLogItem
-            logsList.Add(log)
+            logsList.Add(conversionLogItem)
         End Try
     End Sub
 
@@ -148,7 +147,7 @@ Partial Module modMain
             Dim da As New Odbc.OdbcDataAdapter()
             Dim odbcDataReader As Odbc.OdbcDataReader
             Dim LicenseNo As String
-            Dim i As Integer, i1 As Integer, i2 As Integer, count As Integer
+            Dim i As Integer, brideID As Integer, groomID As Integer, count As Integer
 
             ' Template entries handed to the readers and cleaners are tagged Marriage, while the
             ' exception entry in the Catch block below is tagged Parties.
@@ -178,8 +177,8 @@ Partial Module modMain
                 ' i is the 1-based position of this row and count the total, e.g. the second of
                 ' two bride rows passes i = 2, count = 2; the integer returned is handed straight
                 ' to the parents call for the same row.
-                i1 = ProcessMarriageParties(odbcDataReader, sqlDestConnection, i, count, logs, licenseId, MarriagePartiesValidator.Type.Bride)
-                ProcessMarriagePartiesParents(odbcDataReader, sqlDestConnection, i, count, logs, i1)
+                brideID = ProcessMarriageParties(odbcDataReader, sqlDestConnection, i, count, logs, licenseId, MarriagePartiesValidator.Type.Bride)
+                ProcessMarriagePartiesParents(odbcDataReader, sqlDestConnection, i, count, logs, brideID)
             End While
             odbcDataReader.Close()
 
@@ -198,8 +197,8 @@ Partial Module modMain
                 i = i + 1
                 ' Groom rows follow the same path as brides, differing only in the party type
                 ' passed in.
-                i2 = ProcessMarriageParties(odbcDataReader, sqlDestConnection, i, count, logs, licenseId, MarriagePartiesValidator.Type.Groom)
-                ProcessMarriagePartiesParents(odbcDataReader, sqlDestConnection, i, count, logs, i2)
+                groomID = ProcessMarriageParties(odbcDataReader, sqlDestConnection, i, count, logs, licenseId, MarriagePartiesValidator.Type.Groom)
+                ProcessMarriagePartiesParents(odbcDataReader, sqlDestConnection, i, count, logs, groomID)
             End While
 
             odbcDataReader.Close()
@@ -218,8 +217,7 @@ Partial Module modMain
             conversionLogItem.Comment = "Exception occurred writing marraige party record"
             conversionLogItem.ConversionSection = GlobalMethods.ConversionSections.Parties.ToString()
             conversionLogItem.Type = GlobalMethods.EventType.Exception.ToString()
-            Dim log As ConversionLog = conversionLogItem
-            logs.Add(log)
+            logs.Add(conversionLogItem)
         End Try
 
         'write the logs to the database and clear the logslist for the next use
