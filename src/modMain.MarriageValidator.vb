@@ -176,9 +176,8 @@ Partial Module modMain
             log.Comment = "Exception occurred doing " & sCurSection & " in marriage license record"
             log.ConversionSection = ConversionSections.Marriage.ToString
             log.Type = EventType.Exception.ToString
-            Dim logTmp As ConversionLog = log
 
-            logsList.Add(logTmp)
+            logsList.Add(log)
         End Try
         ' Runs even after an exception. Every entry in the list, including any added before this
         ' call, is stamped with this record's DocID and stored. The list is then cleared so the
