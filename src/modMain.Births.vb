@@ -1,12 +1,10 @@
 Imports ConversionStorage
 Imports ConversionStorage.Domain
 Imports ConversionStorage.DataController
-Imports ConversionReview
 Imports DocuProSecUtil
 Imports System.Data.SqlClient
 Imports System.Windows.Forms.DialogResult
 Imports System.IO
-Imports GlobalMethods
 Imports System.Drawing.Image
 
 

@@ -1,7 +1,5 @@
 Imports ConversionStorage.DataController
 Imports ConversionStorage.Domain
-Imports ConversionReview.Validators
-Imports ConversionReview
 
 Imports System.Data.Odbc
 Imports System.Data.OleDb

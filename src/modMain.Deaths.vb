@@ -2,10 +2,7 @@ Imports System.Data.SqlClient
 Imports ConversionStorage
 Imports ConversionStorage.Domain
 Imports ConversionStorage.DataController
-Imports ConversionReview
 Imports Status
-Imports ReusableMethods
-Imports MakeUsableInPrinting
 
 Partial Module modMain
 

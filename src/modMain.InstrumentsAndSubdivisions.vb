@@ -2,7 +2,6 @@ Imports System.Data.SqlClient
 Imports System.Data.Odbc
 Imports System.Data.OleDb
 Imports System.Net.Mail
-Imports ConversionReview
 Imports DocuProSecUtil
 Imports ConversionStorage.Domain
 Imports ConversionStorage.DataController

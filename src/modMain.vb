@@ -1,5 +1,4 @@
 Imports System.IO
-Imports DocumentConversion
 Imports System.Windows.Forms
 Imports System.Diagnostics.PerformanceCounter
 Imports ConversionStorage
