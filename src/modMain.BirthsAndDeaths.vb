@@ -188,34 +188,34 @@ Partial Module modMain
     ''' The cancel checkbox is checked before each row.
     ''' </summary>
     Public Sub ConvertBirth(conSrc As Object, sqlDestConnection As SqlClient.SqlConnection)
-        Dim connOdbc As Object
-        Dim cmdOdbc As Object
+        Dim odbcCmd As Object
+        Dim countCmd As Object
         Dim sqlCmdDest As New SqlCommand
         Dim odbcDataReader As OdbcDataReader
-        Dim tblNames As DataTable = New DataTable
+        Dim srcTable As DataTable = New DataTable
         Dim sqlQuery As String
-        Dim sourceImageFolder As String
+        Dim resourceImagesPath As String
         Dim destImageFolder As String
-        Dim attachPath As String = String.Empty
+        Dim tableName As String = String.Empty
         Dim copyMoveType As GlobalMethods.CopyOrMoveImage
         Dim logsList As New List(Of ConversionLog)
         Dim progressStatus As Status
         Dim rowCount As Int32 = 0
         Dim daSource As Object
 
-        connOdbc = New OdbcCommand
-        cmdOdbc = New OdbcCommand
+        odbcCmd = New OdbcCommand
+        countCmd = New OdbcCommand
         daSource = New OdbcDataAdapter
 
         'set the table we are converting from
-        attachPath = birthTable
+        tableName = birthTable
         'set the oddbc connection and command objects to that connection
-        connOdbc.Connection = conSrc
-        cmdOdbc.Connection = conSrc
+        odbcCmd.Connection = conSrc
+        countCmd.Connection = conSrc
         'set the sql command connection the same as processing tables
         sqlCmdDest.Connection = sqlDestConnection
         'Gets the path to the folder that contains the images for BIRTH and DEATH records.
-        destImageFolder = CStr(frmMain.txtDestImages.Text & String.Empty)
+        destImageFolder = frmMain.txtDestImages.Text & String.Empty
         ' A trailing backslash is added so the birth image subfolder can be appended directly.
         If Not (String.IsNullOrEmpty(destImageFolder) OrElse destImageFolder.EndsWith("\")) Then
             destImageFolder += "\"
@@ -231,29 +231,29 @@ Partial Module modMain
         sqlQuery = "SELECT OptionValue FROM Options WHERE OptionKey = 'resource_path'"
         sqlCmdDest.CommandText = sqlQuery
         ' Concatenating with a string turns a missing option value into just "\Images\".
-        sourceImageFolder = CStr(sqlCmdDest.ExecuteScalar & "\Images\")
+        resourceImagesPath = CStr(sqlCmdDest.ExecuteScalar & "\Images\")
 
-        sqlQuery = "SELECT * FROM " & attachPath
-        connOdbc.CommandText = sqlQuery
+        sqlQuery = "SELECT * FROM " & tableName
+        odbcCmd.CommandText = sqlQuery
 
         'Gets a count of the rows from the table that we are converting from.
         'This is to populate the process/status bar.
         If ApplicationDeployment.IsNetworkDeployed() = True Or
             frmMain.chkDataTable.Checked = False Then
-            sqlQuery = "SELECT COUNT(*) FROM " & attachPath
+            sqlQuery = "SELECT COUNT(*) FROM " & tableName
 
-            cmdOdbc.CommandText = sqlQuery
+            countCmd.CommandText = sqlQuery
             ' Val of the result concatenated with an empty string turns a null count into 0.
-            rowCount = Val(cmdOdbc.ExecuteScalar & "")
+            rowCount = Val(countCmd.ExecuteScalar & "")
         Else
-            daSource.SelectCommand = connOdbc
+            daSource.SelectCommand = odbcCmd
             ' Zero removes the timeout, so loading a large table can wait indefinitely.
             daSource.SelectCommand.CommandTimeout = 0
-            daSource.Fill(tblNames)
-            rowCount = tblNames.Rows.Count
+            daSource.Fill(srcTable)
+            rowCount = srcTable.Rows.Count
         End If
         progressStatus = New Status(rowCount)
-        odbcDataReader = connOdbc.executeReader()
+        odbcDataReader = odbcCmd.executeReader()
 
         'As long as there are more records in the access database, continue looping
         'using the current authority set, unless the cancel button has been pressed.
@@ -261,12 +261,12 @@ Partial Module modMain
             'updates the status bar on the form
             progressStatus.incrementCount()
 
-            ProcessBirth(odbcDataReader, sqlDestConnection, sqlCmdDest, progressStatus, logsList, destImageFolder + birthSourceImageFolder, sourceImageFolder, copyMoveType)
+            ProcessBirth(odbcDataReader, sqlDestConnection, sqlCmdDest, progressStatus, logsList, destImageFolder + birthSourceImageFolder, resourceImagesPath, copyMoveType)
         End While
         'Clean up the DB connections
         odbcDataReader.Close()
         sqlCmdDest.Dispose()
-        connOdbc.Dispose()
+        odbcCmd.Dispose()
     End Sub
 #End Region
 
