@@ -22,24 +22,24 @@ Partial Module modMain
     ''' </summary>
     Public Sub ConvertDeath(ByVal sourceConnection As Object, sqlDestConnection As SqlConnection)
 
-        Dim dtParcel As New DataTable
-        Dim sqlConnectionDestination As System.Data.SqlClient.SqlCommand = New System.Data.SqlClient.SqlCommand
+        Dim srcTable As New DataTable
+        Dim sqlCmdDest As System.Data.SqlClient.SqlCommand = New System.Data.SqlClient.SqlCommand
         Dim statusLog As List(Of ConversionLog) = New List(Of ConversionLog)
         Dim sourceTable As String = String.Empty
-        Dim sourcePath As String
+        Dim resourceImagesPath As String
         Dim moveImage As CopyOrMoveImage
         Dim destinationPath As String
         Dim rowCount As Integer = 0
 
         Dim sourceTableCommand As Object = New OdbcCommand
         Dim rowCountCommand As Object = New OdbcCommand
-        Dim sqlDataAdapter As Object = New OdbcDataAdapter
+        Dim odbcAdapter As Object = New OdbcDataAdapter
 
         sourceTable = deathTable
 
         sourceTableCommand.Connection = sourceConnection
         rowCountCommand.Connection = sourceConnection
-        sqlConnectionDestination.Connection = sqlDestConnection
+        sqlCmdDest.Connection = sqlDestConnection
 
         ' Appending String.Empty turns a Nothing value into "", so the checks below never see
         ' Nothing.
@@ -56,10 +56,10 @@ Partial Module modMain
             moveImage = CopyOrMoveImage.CopyOverwrite
         End If
 
-        ' If no resource_path row exists, sourcePath becomes just "\Images\".
+        ' If no resource_path row exists, resourceImagesPath becomes just "\Images\".
         Dim query As String = "SELECT OptionValue FROM Options WHERE OptionKey = 'resource_path'"
-        sqlConnectionDestination.CommandText = query
-        sourcePath = sqlConnectionDestination.ExecuteScalar & "\Images\"
+        sqlCmdDest.CommandText = query
+        resourceImagesPath = sqlCmdDest.ExecuteScalar & "\Images\"
 
         'Main SQL
         query = "SELECT * FROM " & sourceTable
@@ -71,11 +71,11 @@ Partial Module modMain
             rowCountCommand.CommandText = query
             rowCount = CInt(Val(rowCountCommand.ExecuteScalar & ""))
         Else
-            sqlDataAdapter.SelectCommand = sourceTableCommand
+            odbcAdapter.SelectCommand = sourceTableCommand
             ' Zero removes the command timeout, so a large table cannot time out during the fill.
-            sqlDataAdapter.SelectCommand.CommandTimeout = 0
-            sqlDataAdapter.Fill(dtParcel)
-            rowCount = dtParcel.Rows.Count
+            odbcAdapter.SelectCommand.CommandTimeout = 0
+            odbcAdapter.Fill(srcTable)
+            rowCount = srcTable.Rows.Count
         End If
 
         Dim statusData As New Status(rowCount)
@@ -87,14 +87,14 @@ Partial Module modMain
         ' Cancel is checked once per row, so the current record always finishes first.
         While sourceTableReader.Read And frmMain.CheckBoxCancel.Checked = False
             statusData.incrementCount()
-            ProcessDeath(sourceTableReader, sqlDestConnection, sqlConnectionDestination, statusData, statusLog, destinationPath & vitalDeathSourceImageFolder, sourcePath, moveImage)
+            ProcessDeath(sourceTableReader, sqlDestConnection, sqlCmdDest, statusData, statusLog, destinationPath & vitalDeathSourceImageFolder, resourceImagesPath, moveImage)
         End While
 
         sourceTableReader.Close()
 
         sourceTableCommand.Dispose()
 
-        sqlConnectionDestination.Dispose()
+        sqlCmdDest.Dispose()
 
     End Sub
 
