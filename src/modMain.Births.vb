@@ -19,10 +19,9 @@ Partial Module modMain
         Dim birthDeathValidator As BirthAndDeathValidator = New BirthAndDeathValidator()
         Dim docID As Integer = 0
         Dim docIDToImport As String
-        Dim aclUser As New ConversionLog
-        aclUser.DocNumber = "Unknown"
-        aclUser.ConversionSection = ConversionSections.Birth.ToString
-        Dim acl As ConversionLog = aclUser
+        Dim currentLog As New ConversionLog
+        currentLog.DocNumber = "Unknown"
+        currentLog.ConversionSection = ConversionSections.Birth.ToString
         Dim deptID As Integer = 0
         Dim docInstCode As String = String.Empty
         Dim countyFIPS As String = String.Empty
@@ -36,44 +35,44 @@ Partial Module modMain
             Dim docNumber As String = CStr(GetDataField(dataReader, birthKeyField))
             ' The cleaned number, not the raw field, becomes the conversion key's DocumentID and
             ' the log identifier.
-            docNumber = Cleaner.cleanText(docNumber, logsList, acl)
+            docNumber = Cleaner.cleanText(docNumber, logsList, currentLog)
             docIDToImport = docNumber
-            acl.DocNumber = docNumber
+            currentLog.DocNumber = docNumber
             docValidator.setDocNumber(docNumber)
             status.UpdateStatus("Converting Birth Cerificate " & docNumber, False)
             Try
                 Dim filingDate As String = CStr(GetDataField(dataReader, birthDateEnteredField))
                 If Not String.IsNullOrEmpty(filingDate) Then
-                    Dim dtRecordingDateTime As DateTime = ParseDateTime(filingDate, "FilingDate", logsList, acl, "")
-                    docValidator.setRecordingDateTime(dtRecordingDateTime, DEFAULT_DATE, logsList, acl)
+                    Dim dtRecordingDateTime As DateTime = ParseDateTime(filingDate, "FilingDate", logsList, currentLog, "")
+                    docValidator.setRecordingDateTime(dtRecordingDateTime, DEFAULT_DATE, logsList, currentLog)
                 Else
                     frmMain.WriteLogEntry("Doc#: " & docNumber & " Blank Filing Date using: " & DEFAULT_DATE)
-                    docValidator.setRecordingDateTime(DEFAULT_DATE, DEFAULT_DATE, logsList, acl)
+                    docValidator.setRecordingDateTime(DEFAULT_DATE, DEFAULT_DATE, logsList, currentLog)
                 End If
             Catch ex As Exception
                 ' A failure reading or parsing the filing date does not abort the record. The
                 ' validator gets Nothing along with DEFAULT_DATE instead.
-                docValidator.setRecordingDateTime(Nothing, DEFAULT_DATE, logsList, acl)
+                docValidator.setRecordingDateTime(Nothing, DEFAULT_DATE, logsList, currentLog)
             End Try
             ''get document file number and add to documentsvalidator & validate
             If Not String.IsNullOrEmpty(CStr(GetDataField(dataReader, birthRecNumField))) Then
                 Dim docFileNumber As String = CStr(GetDataField(dataReader, birthRecNumField))
-                docValidator.setFileNumber(docFileNumber, logsList, acl)
-                docValidator.setNotes("Rec #: " & GetDataField(dataReader, birthRecNumField), logsList, acl)
+                docValidator.setFileNumber(docFileNumber, logsList, currentLog)
+                docValidator.setNotes("Rec #: " & GetDataField(dataReader, birthRecNumField), logsList, currentLog)
             End If
 
             If Not String.IsNullOrEmpty(CStr(GetDataField(dataReader, birthCertNumField))) Then
-                docValidator.setNotes("CERT #: " & GetDataField(dataReader, birthCertNumField), logsList, acl)
+                docValidator.setNotes("CERT #: " & GetDataField(dataReader, birthCertNumField), logsList, currentLog)
             End If
 
-            docValidator.setExempt(False, logsList, acl)
-            docValidator.setCharged(False, logsList, acl)
-            docValidator.setNotes(CStr(GetDataField(dataReader, birthDocCommentsField)), logsList, acl)
-            docValidator.setNotes(CStr(GetDataField(dataReader, birthDocNotesField)), logsList, acl)
-            docValidator.setNotes("DOCUMENT: " & GetDataField(dataReader, birthDocDescField), logsList, acl)
+            docValidator.setExempt(False, logsList, currentLog)
+            docValidator.setCharged(False, logsList, currentLog)
+            docValidator.setNotes(CStr(GetDataField(dataReader, birthDocCommentsField)), logsList, currentLog)
+            docValidator.setNotes(CStr(GetDataField(dataReader, birthDocNotesField)), logsList, currentLog)
+            docValidator.setNotes("DOCUMENT: " & GetDataField(dataReader, birthDocDescField), logsList, currentLog)
 
             ''get document instrument code and add to documentsvalidator & validate
-            docValidator.setInstrumentCode(sqlDestConnection, birthDocType, logsList, acl)
+            docValidator.setInstrumentCode(sqlDestConnection, birthDocType, logsList, currentLog)
 
             Dim book, page, volume As String
             Dim blnBooksAndPages As Boolean = True
@@ -84,32 +83,32 @@ Partial Module modMain
                 ' Book, page and volume are set only when book or page has a value. A volume with
                 ' no book and no page is dropped.
                 If Not String.IsNullOrEmpty(book) Or Not String.IsNullOrEmpty(page) Then
-                    docValidator.setBook(book, logsList, acl)
-                    docValidator.setPage(page, logsList, acl)
-                    docValidator.setVolume(volume, logsList, acl)
+                    docValidator.setBook(book, logsList, currentLog)
+                    docValidator.setPage(page, logsList, currentLog)
+                    docValidator.setVolume(volume, logsList, currentLog)
                 End If
             Else
-                docValidator.setBook(volume, logsList, acl)
-                docValidator.setPage(page, logsList, acl)
+                docValidator.setBook(volume, logsList, currentLog)
+                docValidator.setPage(page, logsList, currentLog)
             End If
 
-            docValidator.setDateReturned(GetDataFieldAsDate(dataReader, birthDocReturnDateField, logsList, acl), logsList, acl)
-            docValidator.setReturnTo(CStr(GetDataField(dataReader, birthDocReturnToField)), logsList, acl)
-            docValidator.setReturnAdd1(CStr(GetDataField(dataReader, birthDocReturnAddress1Field)), logsList, acl)
-            docValidator.setReturnAdd2(CStr(GetDataField(dataReader, birthDocReturnAddress2Field)), logsList, acl)
-            docValidator.setReturnCity(CStr(GetDataField(dataReader, birthDocReturnCityField)), logsList, acl)
-            docValidator.setReturnState(GetStateCode(sqlDestConnection, CStr(GetDataField(dataReader, birthDocReturnStateField))), logsList, acl)
-            docValidator.setReturnZip(CStr(GetDataField(dataReader, birthDocReturnZipField)), logsList, acl)
-            docValidator.setPages(CInt(GetDataFieldAsInteger(dataReader, birthDocPagesField, logsList, acl)), logsList, acl)
+            docValidator.setDateReturned(GetDataFieldAsDate(dataReader, birthDocReturnDateField, logsList, currentLog), logsList, currentLog)
+            docValidator.setReturnTo(CStr(GetDataField(dataReader, birthDocReturnToField)), logsList, currentLog)
+            docValidator.setReturnAdd1(CStr(GetDataField(dataReader, birthDocReturnAddress1Field)), logsList, currentLog)
+            docValidator.setReturnAdd2(CStr(GetDataField(dataReader, birthDocReturnAddress2Field)), logsList, currentLog)
+            docValidator.setReturnCity(CStr(GetDataField(dataReader, birthDocReturnCityField)), logsList, currentLog)
+            docValidator.setReturnState(GetStateCode(sqlDestConnection, CStr(GetDataField(dataReader, birthDocReturnStateField))), logsList, currentLog)
+            docValidator.setReturnZip(CStr(GetDataField(dataReader, birthDocReturnZipField)), logsList, currentLog)
+            docValidator.setPages(CInt(GetDataFieldAsInteger(dataReader, birthDocPagesField, logsList, currentLog)), logsList, currentLog)
 
             If Not String.IsNullOrEmpty(CStr(GetDataField(dataReader, birthAlertMsgField))) Then
-                docValidator.setNotes("AlertMsg: " & GetDataField(dataReader, birthAlertMsgField), logsList, acl)
+                docValidator.setNotes("AlertMsg: " & GetDataField(dataReader, birthAlertMsgField), logsList, currentLog)
             End If
             If Not String.IsNullOrEmpty(CStr(GetDataField(dataReader, birthRaceField))) Then
-                docValidator.setNotes("Race: " & GetDataField(dataReader, birthRaceField), logsList, acl)
+                docValidator.setNotes("Race: " & GetDataField(dataReader, birthRaceField), logsList, currentLog)
             End If
             If Not String.IsNullOrEmpty(CStr(GetDataField(dataReader, birthHospitalField))) Then
-                docValidator.setNotes("Hospital: " & GetDataField(dataReader, birthHospitalField), logsList, acl)
+                docValidator.setNotes("Hospital: " & GetDataField(dataReader, birthHospitalField), logsList, currentLog)
             End If
 
             ''get document object
@@ -124,28 +123,28 @@ Partial Module modMain
                 ck.DocID = docID
                 ' Links the new DocID back to the cleaned legacy document number, so the record
                 ' can be traced after conversion.
-                ck.DocumentID = acl.DocNumber
+                ck.DocumentID = currentLog.DocNumber
                 ck.Department = "Birth"
                 ck.AttachmentID = String.Empty
                 ConversionStorage.DataController.ConversionKeyProvider.StoreConversionKey(ck)
 
                 Dim docInstrument As ConversionStorage.Domain.DocumentInstrument = docValidator.ValidateDocInstrument(docID)
                 ConversionStorage.DataController.DocumentInstruments.StoreDocumentInstrument(docInstrument)
-                InsertEventLogs(sqlDestConnection, docID, acl.DocNumber, 1, 0)
+                InsertEventLogs(sqlDestConnection, docID, currentLog.DocNumber, 1, 0)
                 ' The birth details attach to the DocID just created, so this must follow the
                 ' document insert.
                 birthDeathValidator.setDocID(docID)
 
-                birthDeathValidator.setRecordType("Birth", logsList, acl)
-                birthDeathValidator.setLastName(CStr(GetDataField(dataReader, birthLastNameField)), logsList, acl)
-                birthDeathValidator.setFirstName(CStr(GetDataField(dataReader, birthFirstNameField)), logsList, acl)
-                birthDeathValidator.setMiddleName(CStr(GetDataField(dataReader, birthMiddleNameField)), logsList, acl)
-                birthDeathValidator.setFatherName(CStr(GetDataField(dataReader, birthFatherNameField)), logsList, acl)
-                birthDeathValidator.setMotherName(CStr(GetDataField(dataReader, birthMotherNameField)), logsList, acl)
-                birthDeathValidator.setGender(CStr(GetDataField(dataReader, birthSexField)), logsList, acl)
-                birthDeathValidator.setBirthDate(CDate(GetDataFieldAsDate(dataReader, birthDOBField, logsList, acl)), logsList, acl)
-                birthDeathValidator.setCity(CStr(GetDataField(dataReader, birthCityField)), logsList, acl)
-                birthDeathValidator.setCounty(CStr(GetDataField(dataReader, birthCountyField)), logsList, acl)
+                birthDeathValidator.setRecordType("Birth", logsList, currentLog)
+                birthDeathValidator.setLastName(CStr(GetDataField(dataReader, birthLastNameField)), logsList, currentLog)
+                birthDeathValidator.setFirstName(CStr(GetDataField(dataReader, birthFirstNameField)), logsList, currentLog)
+                birthDeathValidator.setMiddleName(CStr(GetDataField(dataReader, birthMiddleNameField)), logsList, currentLog)
+                birthDeathValidator.setFatherName(CStr(GetDataField(dataReader, birthFatherNameField)), logsList, currentLog)
+                birthDeathValidator.setMotherName(CStr(GetDataField(dataReader, birthMotherNameField)), logsList, currentLog)
+                birthDeathValidator.setGender(CStr(GetDataField(dataReader, birthSexField)), logsList, currentLog)
+                birthDeathValidator.setBirthDate(CDate(GetDataFieldAsDate(dataReader, birthDOBField, logsList, currentLog)), logsList, currentLog)
+                birthDeathValidator.setCity(CStr(GetDataField(dataReader, birthCityField)), logsList, currentLog)
+                birthDeathValidator.setCounty(CStr(GetDataField(dataReader, birthCountyField)), logsList, currentLog)
                 Dim birthDeath As ConversionStorage.Domain.BirthAndDeath = birthDeathValidator.Validate
                 ConversionStorage.DataController.BirthAndDeath.StoreBirthAndDeath(birthDeath)
 
@@ -167,7 +166,7 @@ Partial Module modMain
         Catch ex As Exception
             ' docID is logged as 0 here even if the document row was already inserted. The cause
             ' goes through WriteConversionLog, not through logsList.
-            WriteConversionLog(0, acl.DocNumber, String.Empty, String.Empty, ex.Message, If(ex.InnerException Is Nothing, String.Empty, ex.InnerException.ToString()), "Exception occurred creating birth record", ConversionSections.Birth.ToString, EventType.Exception.ToString)
+            WriteConversionLog(0, currentLog.DocNumber, String.Empty, String.Empty, ex.Message, If(ex.InnerException Is Nothing, String.Empty, ex.InnerException.ToString()), "Exception occurred creating birth record", ConversionSections.Birth.ToString, EventType.Exception.ToString)
         End Try
         ' Stores entries left unsaved when an exception skipped the flush inside the Try block.
         ' This also empties the shared list before the next record.
