@@ -174,10 +174,10 @@ Partial Module modMain
                 docValidator.setNotes("Race: " & GetDataField(dataReader, deathRaceField), logsList, convLogDocNumber)
             End If
 
-            Dim instrument As ConversionStorage.Domain.Document = docValidator.Validate(logsList)
+            Dim document As ConversionStorage.Domain.Document = docValidator.Validate(logsList)
             ' Everything tied to the document runs only when the insert reports at least one row.
             ' Otherwise only an error log is written, and DocID stays 0.
-            If (InsertDocRecord(sqlDestConnection, instrument)) > 0 Then
+            If (InsertDocRecord(sqlDestConnection, document)) > 0 Then
                 'Get Document ID
                 DocID = GetNewRecordID(sqlDestConnection, "Documents")
                 ' Maps the new DocID back to the number as read from the source, before cleaning.
@@ -219,8 +219,8 @@ Partial Module modMain
                 ' vital record's own fields.
                 validator.setCity(GetDataField(dataReader, deathCityField), logsList, convLogDocNumber)
                 validator.setCounty(GetDataField(dataReader, deathCountyField), logsList, convLogDocNumber)
-                Dim Bth_Dth_instrument As ConversionStorage.Domain.BirthAndDeath = validator.Validate()
-                ConversionStorage.DataController.BirthAndDeath.StoreBirthAndDeath(Bth_Dth_instrument)
+                Dim birthDeathRecord As ConversionStorage.Domain.BirthAndDeath = validator.Validate()
+                ConversionStorage.DataController.BirthAndDeath.StoreBirthAndDeath(birthDeathRecord)
                 'Process image
                 imageFileName = GetDataField(dataReader, deathImageFileNameField)
 
