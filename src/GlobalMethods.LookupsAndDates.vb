@@ -1,5 +1,4 @@
 Imports System.Data.SqlClient
-Imports ConversionStorage.CsvCollection
 ''' <summary>
 ''' Lookup and update helpers shared by the conversion. Each call builds and runs its own command on
 ''' the caller's connection, which must already be open.
@@ -56,9 +55,9 @@ Public Module GlobalMethods
             If stateCountry.Contains("/") Then
                 ' Only the text before the first and second slash is used. Anything after a second
                 ' slash is ignored.
-                Dim Str() As String = stateCountry.Split("/"c)
-                state = Str(0)
-                country = Str(1)
+                Dim parts() As String = stateCountry.Split("/"c)
+                state = parts(0)
+                country = parts(1)
             Else
                 state = stateCountry
             End If
@@ -164,8 +163,7 @@ Public Module GlobalMethods
         cmd.Dispose()
         ' No matching row or a NULL RecordDateTime leaves ret as Nothing, so the caller gets an
         ' empty Date?.
-        If Not ret Is Nothing Then Return ret
-        Return Nothing
+        Return ret
     End Function
 
     Public Function GetFileNumber(con As SqlConnection, docID As Integer) As String
@@ -218,7 +216,7 @@ Public Module GlobalMethods
     Public Function GetCityName(con As SqlConnection, code As String) As String
         Dim cmd As New SqlCommand
         Dim sqlstr As String = Nothing
-        Dim sqlret As String = Nothing
+        Dim cityName As String = Nothing
         Dim dataadapter = New SqlDataAdapter
         Dim datatable = New DataTable
 
@@ -231,19 +229,19 @@ Public Module GlobalMethods
         ' matching code wins.
         dataadapter.Fill(datatable)
 
-        For Each thisData As DataRow In datatable.Rows()
-            If thisData("Municipality Code") = code Then
-                sqlret = thisData("Municipality Description") & ""
+        For Each row As DataRow In datatable.Rows()
+            If row("Municipality Code") = code Then
+                cityName = row("Municipality Description") & ""
                 Exit For
             Else
                 ' Returns "" when rows exist but none match, and Nothing when the table has no
                 ' rows.
-                sqlret = ""
+                cityName = ""
             End If
         Next
 
         cmd.Dispose()
-        Return sqlret
+        Return cityName
     End Function
 
     Public Function GetStateAbbrev(con As SqlConnection, st As String) As String
@@ -354,7 +352,6 @@ Public Module GlobalMethods
     ''' </summary>
     Public Function AutoFormatDate(sIn As String) As String
         Dim newDate As String = ""
-        Dim betterDate As Date
         If sIn = "" Then
             Return newDate
         Else
@@ -461,10 +458,7 @@ Public Module GlobalMethods
         Dim hour As String = String.Empty
         Dim mins As String = String.Empty
         Dim sec As String = String.Empty
-        Dim x As String = String.Empty
-        Dim newDate As Date = Nothing
         Dim dDate As Date = Nothing
-        Dim newDateTime As Date = Nothing
         Dim timeSuffix As String = String.Empty
 
         If dt.Length = 8 AndAlso Not dt.Contains("/") Then
@@ -506,7 +500,7 @@ Public Module GlobalMethods
         ' hour is never empty, so only an unrecognised dt skips parsing. In that case the default
         ' Date (01/01/0001) is returned.
         If Not String.IsNullOrEmpty(year) AndAlso Not String.IsNullOrEmpty(hour) Then
-            dDate = CDate(Val(month & "").ToString & "/" & Val(day & "").ToString & "/" & year & " " & hour & ":" & mins & ":" & sec & " " & timeSuffix)
+            dDate = CDate(Val(month).ToString & "/" & Val(day).ToString & "/" & year & " " & hour & ":" & mins & ":" & sec & " " & timeSuffix)
         End If
 
         Return dDate
@@ -524,13 +518,10 @@ Public Module GlobalMethods
         Dim mo As String = String.Empty
         Dim da As String = String.Empty
         If d.Length = 8 Then
-            yr = String.Empty
-            mo = String.Empty
-            da = String.Empty
             yr = d.Substring(0, 4)
             mo = d.Substring(4, 2)
             da = d.Substring(6, 2)
-            dt = Val(mo & "").ToString & "/" & Val(da & "").ToString & "/" & yr
+            dt = Val(mo).ToString & "/" & Val(da).ToString & "/" & yr
         Else
             num = d
             da = Right(num, 2)
@@ -546,7 +537,7 @@ Public Module GlobalMethods
             If da = "00" Then
                 dt = mo & "-" & yr
             Else
-                dt = Val(mo & "").ToString & "/" & Val(da & "").ToString & "/" & yr
+                dt = Val(mo).ToString & "/" & Val(da).ToString & "/" & yr
             End If
         End If
         ' CDate throws when the remaining text is not a date. For example, a leading part of any
