@@ -11,20 +11,17 @@ Partial Public Module GlobalMethods
     ''' ignored.
     ''' </summary>
     Public Function FormatDateString(ByVal d As String) As String
-        Dim year As String = d.Substring(0, 4) & ""
-        Dim month As String = d.Substring(4, 2) & ""
-        Dim day As String = d.Substring(6, 2) & ""
+        Dim year As String = d.Substring(0, 4)
+        Dim month As String = d.Substring(4, 2)
+        Dim day As String = d.Substring(6, 2)
 
-        FormatDateString = month & "/" & day & "/" & year
-
-        Return FormatDateString
+        Return month & "/" & day & "/" & year
 
     End Function
     Public Function HasConversionTable(ByVal con As SqlConnection, ByVal tbl As String) As Boolean
         Dim cmd As New SqlCommand
         cmd.Connection = con
-        Dim _cmdText As String = "SELECT table_name 'TableName' FROM information_schema.tables WHERE table_name = '" & GlobalMethods.SqlSafe(tbl) & "'"
-        cmd.CommandText = _cmdText
+        cmd.CommandText = "SELECT table_name 'TableName' FROM information_schema.tables WHERE table_name = '" & GlobalMethods.SqlSafe(tbl) & "'"
         ' When no table matches, ExecuteScalar returns Nothing, and appending String.Empty
         ' turns that into "" so the result is False.
         Dim checkName As String = cmd.ExecuteScalar & String.Empty
@@ -40,7 +37,7 @@ Partial Public Module GlobalMethods
     End Function
     Public Sub SetOption(ByVal OptionKey As String, ByVal sValue As String, Optional ByVal con As SqlConnection = Nothing, Optional ByVal trans As SqlTransaction = Nothing)
         Dim cmd As New SqlCommand
-        Dim _cmdText As String = "SELECT OptionID FROM Options WHERE OptionKey = @OptionKey"
+        Dim sql As String = "SELECT OptionID FROM Options WHERE OptionKey = @OptionKey"
 
         ' con is optional in the signature, but the queries below need an open connection
         ' here.
@@ -52,16 +49,16 @@ Partial Public Module GlobalMethods
         ' sent as an empty string.
         cmd.Parameters.AddWithValue("@OptionKey", If(OptionKey, String.Empty))
 
-        cmd.CommandText = _cmdText
+        cmd.CommandText = sql
         ' A missing row gives Nothing, which Val turns into 0 and so leads to an insert. An
         ' OptionID of 0 is handled the same way.
         If Val(cmd.ExecuteScalar & "") <> 0 Then
-            _cmdText = "UPDATE Options SET OptionValue = '" & SqlSafe(sValue) & "' WHERE OptionKey = @OptionKey"
+            sql = "UPDATE Options SET OptionValue = '" & SqlSafe(sValue) & "' WHERE OptionKey = @OptionKey"
         Else
-            _cmdText = "INSERT INTO Options (OptionKey, OptionValue) VALUES (@OptionKey, '" & SqlSafe(sValue) & "')"
+            sql = "INSERT INTO Options (OptionKey, OptionValue) VALUES (@OptionKey, '" & SqlSafe(sValue) & "')"
         End If
 
-        cmd.CommandText = _cmdText
+        cmd.CommandText = sql
         cmd.ExecuteNonQuery()
         cmd.Dispose()
 
@@ -84,12 +81,10 @@ Partial Public Module GlobalMethods
 
     Public Function ImageExists(ByVal con As SqlConnection, ByVal doc As Integer, ByVal page As Integer) As Boolean
         Dim cmd As New SqlCommand
-        Dim _cmdText As String
         cmd.Connection = con
 
-        _cmdText = "SELECT ImageID FROM Images WHERE DocID = " & doc & " AND PageNumber = " & page
+        cmd.CommandText = "SELECT ImageID FROM Images WHERE DocID = " & doc & " AND PageNumber = " & page
 
-        cmd.CommandText = _cmdText
         ' No matching row gives 0 and so False. When several images share the DocID and page,
         ' only the first ImageID returned is checked.
         Dim imageId As Integer = CInt(Val(cmd.ExecuteScalar & ""))
@@ -110,12 +105,12 @@ Partial Public Module GlobalMethods
         End If
 
     End Sub
-    Public Sub DoMarriageLicenseBalanceReport(ByVal con As SqlConnection, ByVal sLogFilePath As String)
+    Public Sub DoMarriageLicenseBalanceReport(ByVal con As SqlConnection, ByVal sLogFolderPath As String)
         Dim cmd As New SqlCommand
         cmd.Connection = con
 
         ' FileMode.Create overwrites any earlier report in the folder.
-        mReportFile = New System.IO.FileStream(sLogFilePath & "\" & "MarriageLicenseBalancingReport.txt", IO.FileMode.Create)
+        mReportFile = New System.IO.FileStream(sLogFolderPath & "\" & "MarriageLicenseBalancingReport.txt", IO.FileMode.Create)
         mReportWriter = New System.IO.StreamWriter(mReportFile)
 
         WriteReportEntry("------------------- " & "MARRIAGE LICENSE COUNTS FOR " & My.Settings.ProjectCounty.ToUpper & "  ------------------")
@@ -176,7 +171,7 @@ Partial Public Module GlobalMethods
         Dim numTitles As Integer
         Dim numCancelledTitles As Integer
         Dim numTitleLiens As Integer
-        Dim s As New Status(0)
+        Dim stat As New Status(0)
 
         cmd.Connection = con
 
@@ -186,7 +181,7 @@ Partial Public Module GlobalMethods
         WriteReportEntry("------------------- " & "TITLES AND LIENS COUNTS FOR " & My.Settings.ProjectCounty.ToUpper & " ------------------")
 
         numTitles = 0
-        s.UpdateMessage("Getting Title counts...", False)
+        stat.UpdateMessage("Getting Title counts...", False)
         sql = "SELECT COUNT(*) FROM Titles"
         cmd.CommandText = sql
         numTitles = Val(cmd.ExecuteScalar & "")
@@ -194,7 +189,7 @@ Partial Public Module GlobalMethods
 
         'check for first and last issue times
         minTime = String.Empty
-        s.UpdateMessage("Getting earliest Title issue date", False)
+        stat.UpdateMessage("Getting earliest Title issue date", False)
         sql = "SELECT TOP 1 IssueDate FROM Titles WHERE IssueDate IS NOT NULL ORDER BY IssueDate"
         cmd.CommandText = sql
 
@@ -203,24 +198,24 @@ Partial Public Module GlobalMethods
         ' are split back out of that text.
         minTime = cmd.ExecuteScalar()
         If Not String.IsNullOrEmpty(minTime) Then
-            minTime = CDate(DateValue(minTime)).ToShortDateString & " " & CDate(TimeValue(minTime)).ToLongTimeString
+            minTime = DateValue(minTime).ToShortDateString & " " & TimeValue(minTime).ToLongTimeString
             WriteReportEntry("Earliest issued title date and time: " & minTime & vbCrLf)
         End If
 
         maxTime = String.Empty
-        s.UpdateMessage("Getting latest Title issue date", False)
+        stat.UpdateMessage("Getting latest Title issue date", False)
         sql = "SELECT TOP 1 IssueDate FROM Titles WHERE IssueDate IS NOT NULL ORDER BY IssueDate DESC"
         cmd.CommandText = sql
 
         maxTime = cmd.ExecuteScalar()
         If Not String.IsNullOrEmpty(maxTime) Then
-            maxTime = CDate(DateValue(maxTime)).ToShortDateString & " " & CDate(TimeValue(maxTime)).ToLongTimeString
+            maxTime = DateValue(maxTime).ToShortDateString & " " & TimeValue(maxTime).ToLongTimeString
             WriteReportEntry("Latest issued title date and time: " & maxTime & vbCrLf)
         End If
         mReportWriter.Flush()
 
         numCancelledTitles = 0
-        s.UpdateMessage("Getting Title cancelled count", False)
+        stat.UpdateMessage("Getting Title cancelled count", False)
         sql = "SELECT COUNT(*) FROM Titles WHERE Cancelled = 1"
         cmd.CommandText = sql
         numCancelledTitles = Val(cmd.ExecuteScalar & "")
@@ -228,7 +223,7 @@ Partial Public Module GlobalMethods
         mReportWriter.Flush()
 
         numTitleLiens = 0
-        s.UpdateMessage("Getting Title Liens count", False)
+        stat.UpdateMessage("Getting Title Liens count", False)
         sql = "SELECT COUNT(*) FROM TitleLiens"
         cmd.CommandText = sql
         numTitleLiens = Val(cmd.ExecuteScalar & "")
@@ -240,11 +235,11 @@ Partial Public Module GlobalMethods
         MessageBox.Show("Titles Balancing Report Written")
 
     End Sub
-    Public Sub DoDocCountsReport(ByVal con As SqlConnection, ByVal slogFolderPath As String)
+    Public Sub DoDocCountsReport(ByVal con As SqlConnection, ByVal sLogFolderPath As String)
         Dim cmd As New SqlCommand
         cmd.Connection = con
 
-        mReportFile = New System.IO.FileStream(slogFolderPath & "\" & "DocCountsReport.txt", IO.FileMode.Create)
+        mReportFile = New System.IO.FileStream(sLogFolderPath & "\" & "DocCountsReport.txt", IO.FileMode.Create)
         mReportWriter = New System.IO.StreamWriter(mReportFile)
 
         WriteReportEntry("------------------- " & "DOC COUNTS FOR " & My.Settings.ProjectCounty.ToUpper & " ------------------")
@@ -281,7 +276,7 @@ Partial Public Module GlobalMethods
                     ' The name is truncated and then padded to exactly 26 characters so the
                     ' columns stay aligned.
                     If sName.Length > 26 Then sName = sName.Substring(0, 26)
-                    sName = sName.PadRight(26, CChar(" "))
+                    sName = sName.PadRight(26, " "c)
                 End If
 
                 If Not IsDBNull(row("Type")) Then
