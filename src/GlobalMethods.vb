@@ -298,7 +298,7 @@ Partial Public Module GlobalMethods
         Return lId
     End Function
 
-    Public Function GetMarrigePartyID(ByVal con As SqlClient.SqlConnection, ByVal lic As Integer, ByVal type As Integer) As Integer
+    Public Function GetMarriagePartyID(ByVal con As SqlClient.SqlConnection, ByVal lic As Integer, ByVal type As Integer) As Integer
         Dim sMatch As String
         Dim lId As Integer
 
@@ -510,7 +510,7 @@ Partial Public Module GlobalMethods
         Return lId
     End Function
 
-    Public Function GetMarrigeLicInstrument(ByVal con As SqlClient.SqlConnection) As Integer
+    Public Function GetMarriageLicInstrument(ByVal con As SqlClient.SqlConnection) As Integer
         Dim sMatch As String
         Dim lId As Integer
 
