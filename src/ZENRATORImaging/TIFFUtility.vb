@@ -126,11 +126,8 @@ Public Class TIFFUtility
     Public Sub ProcessMultipageFilesInAdvance(ByVal dr As Odbc.OdbcDataReader, ByVal con As SqlClient.SqlConnection, ByVal imageFolder As String, ByVal Dept As String, ByVal iDept As Integer, ByVal status As Status)
 
         Dim fileName As String = String.Empty
-        Dim path As String = String.Empty
         Dim DocID As Integer = 0
-        Dim pages As Integer = 0
         Dim StartPg As Integer = 0
-        Dim ImageFile As String = String.Empty
 
         Dim DocNumber As String, instrument As String, book As String, page As String
         Dim numPages As Integer
