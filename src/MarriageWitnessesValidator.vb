@@ -98,13 +98,10 @@ Public Class MarriageWitnessesValidator
         End If
     End Sub
     Public Sub setState(ByVal con As SqlClient.SqlConnection, ByVal sState As String, Optional ByRef logs As List(Of ConversionStorage.Domain.ConversionLog) = Nothing, Optional ByVal logTemplate As ConversionStorage.Domain.ConversionLog = Nothing)
-        Dim tempState As Integer = 0
-
         If Not String.IsNullOrEmpty(sState) Then
             ' The ID returned by GetStateID is stored without a range check. Empty input leaves
             ' State unchanged.
-            tempState = GlobalMethods.GetStateID(con, sState)
-            State = tempState
+            State = GlobalMethods.GetStateID(con, sState)
         End If
 
     End Sub
@@ -132,7 +129,6 @@ Public Class MarriageWitnessesValidator
             Not String.IsNullOrEmpty(Title) Then
 
                 Dim s As New ConversionStorage.Domain.MarriageWitness
-                Dim ret As ConversionStorage.Domain.MarriageWitness
 
                 s.LicenseID = LicenseID
                 s.Type = WitnessType
@@ -147,8 +143,7 @@ Public Class MarriageWitnessesValidator
                 s.Title = Title
                 s.County = County
                 s.TelephoneNumber = TelephoneNumber
-                ret = s
-                Return ret
+                Return s
             End If
         End If
         Return Nothing

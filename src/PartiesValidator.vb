@@ -36,15 +36,13 @@ Public Class PartiesValidator
             Throw New ArgumentException("DocID needs to be set to a value")
         Else
             Dim party As New ConversionStorage.Domain.Party
-            Dim ret As New ConversionStorage.Domain.Party
 
             party.DocumentID = iDocID
             party.PartyName = sPartyName
             party.PartyType = tPartyType
             party.SortOrder = iSortOrder
 
-            ret = party
-            Return ret
+            Return party
         End If
     End Function
 

@@ -95,7 +95,6 @@ Public Class PartyAddressValidator
         Else
 
             Dim s As New ConversionStorage.Domain.PartyAddress
-            Dim ret As ConversionStorage.Domain.PartyAddress
 
             s.PartyID = iPartyID
             s.Address1 = sAddress1
@@ -103,8 +102,7 @@ Public Class PartyAddressValidator
             s.City = sCity
             s.State = sState
             s.Zip = sZip
-            ret = s
-            Return ret
+            Return s
         End If
     End Function
 

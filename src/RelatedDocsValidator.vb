@@ -73,14 +73,12 @@ Public Class RelatedDocsValidator
         ' result.
         If iDocID > 0 Then
             Dim s As New ConversionStorage.Domain.RelatedDocument
-            Dim ret As ConversionStorage.Domain.RelatedDocument
             s.DocID = iDocID
             s.RelatedDocID = iRelatedDocID
             s.RelatedDocNumber = sRelatedDocNumber
             s.RelatedBook = sRelatedBook
             s.RelatedPage = sRelatedPage
-            ret = s
-            Return ret
+            Return s
         Else
             Return Nothing
         End If

@@ -96,15 +96,13 @@ Public Class SubdivisionsValidator
 
     Public Function Validate() As ConversionStorage.Domain.Subdivision
         Dim s As New ConversionStorage.Domain.Subdivision
-        Dim ret As ConversionStorage.Domain.Subdivision
 
         s.Name = sSubdivisionName
         s.Code = sSubCode
         s.Description = sDescription
         ' CityID is 0 when never set, and setCityID also accepts 0.
         s.CityID = iCityID
-        ret = s
-        Return ret
+        Return s
     End Function
 
 End Class
