@@ -95,11 +95,11 @@ Public Class DocumentsValidator
                 dtRecordDateTime = dtRecDate
             Else
                 dtRecordDateTime = defaultDate
-                ConversionLogWriter.logErrorMessages("RecordingDateTime", GlobalMethods.EventType.Invalid_Date.ToString.Replace("_", " "), "Invalid Date", "RecordingDateTime is an invalid date or prior to 1/1/1753, using default date", CDate(dtRecDate), CDate(defaultDate), logs, logTemplate)
+                ConversionLogWriter.logErrorMessages("RecordingDateTime", GlobalMethods.EventType.Invalid_Date.ToString.Replace("_", " "), "Invalid Date", "RecordingDateTime is an invalid date or prior to 1/1/1753, using default date", dtRecDate, defaultDate, logs, logTemplate)
             End If
         Else
             dtRecordDateTime = defaultDate
-            ConversionLogWriter.logErrorMessages("RecordingDateTime", GlobalMethods.EventType.Invalid_Date.ToString.Replace("_", " "), "Blank Rec Date", "RecordingDateTime is not set using default date", CDate(dtRecDate), CDate(defaultDate), logs, logTemplate)
+            ConversionLogWriter.logErrorMessages("RecordingDateTime", GlobalMethods.EventType.Invalid_Date.ToString.Replace("_", " "), "Blank Rec Date", "RecordingDateTime is not set using default date", dtRecDate, defaultDate, logs, logTemplate)
         End If
     End Sub
 
@@ -221,7 +221,7 @@ Public Class DocumentsValidator
             If IsDate(CreateDateTime) AndAlso CreateDateTime >= DateValue("1/1/1753") Then
                 dtCreateDateTime = CreateDateTime
             Else
-                ConversionLogWriter.logErrorMessages("CreateDateTime", GlobalMethods.EventType.Invalid_Date.ToString.Replace("_", " "), "Invalid CreateDateTime", "CreateDateTime must be must be a valid date and > 1/1/1753, the value will not be set", CDate(CreateDateTime), "", logs, logTemplate)
+                ConversionLogWriter.logErrorMessages("CreateDateTime", GlobalMethods.EventType.Invalid_Date.ToString.Replace("_", " "), "Invalid CreateDateTime", "CreateDateTime must be must be a valid date and > 1/1/1753, the value will not be set", CreateDateTime, "", logs, logTemplate)
             End If
         End If
     End Sub
@@ -233,7 +233,7 @@ Public Class DocumentsValidator
             If IsDate(LastModDateTime) AndAlso LastModDateTime >= DateValue("1/1/1753") Then
                 dtLastModDateTime = LastModDateTime
             Else
-                ConversionLogWriter.logErrorMessages("LastModDateTime", GlobalMethods.EventType.Invalid_Date.ToString.Replace("_", " "), "Invalid LastModDateTime", "LastModDateTime must be must be a valid date and > 1/1/1753, the value will not be set", CDate(LastModDateTime), "", logs, logTemplate)
+                ConversionLogWriter.logErrorMessages("LastModDateTime", GlobalMethods.EventType.Invalid_Date.ToString.Replace("_", " "), "Invalid LastModDateTime", "LastModDateTime must be must be a valid date and > 1/1/1753, the value will not be set", LastModDateTime, "", logs, logTemplate)
             End If
         End If
     End Sub
@@ -286,16 +286,14 @@ Public Class DocumentsValidator
         ' An ID of 0 means the instrument was not found. The 0 is still carried into
         ' ValidateDocInstrument.
         If iInst = 0 Then
-            Dim field As String = "InstName"
-            ConversionLogWriter.logErrorMessages(field, GlobalMethods.EventType.Invalid_Entry.ToString.Replace("_", " "), "Unknown Instrument", "The given instrument name could not be found in the instrument table", InstrumentName, "Unknown (ID: 0)", logs, logTemplate)
+            ConversionLogWriter.logErrorMessages("InstName", GlobalMethods.EventType.Invalid_Entry.ToString.Replace("_", " "), "Unknown Instrument", "The given instrument name could not be found in the instrument table", InstrumentName, "Unknown (ID: 0)", logs, logTemplate)
         End If
     End Sub
     Public Sub setInstrumentCode(ByVal con As SqlConnection, ByVal InstrumentCode As String, ByRef logs As List(Of ConversionLog), ByVal logTemplate As ConversionLog)
         sInstCode = InstrumentCode
         iInst = GlobalMethods.GetInstIDByCode(con, InstrumentCode)
         If iInst = 0 Then
-            Dim field As String = "InstCode"
-            ConversionLogWriter.logErrorMessages(field, GlobalMethods.EventType.Invalid_Entry.ToString.Replace("_", " "), "Unknown Instrument", "The given instrument code could not be found in the instrument table", InstrumentCode, "Unknown (ID: 0)", logs, logTemplate)
+            ConversionLogWriter.logErrorMessages("InstCode", GlobalMethods.EventType.Invalid_Entry.ToString.Replace("_", " "), "Unknown Instrument", "The given instrument code could not be found in the instrument table", InstrumentCode, "Unknown (ID: 0)", logs, logTemplate)
         End If
     End Sub
     Public Sub setBook(ByVal Book As String, ByRef logs As List(Of ConversionLog), ByVal logTemplate As ConversionLog)
