@@ -38,7 +38,7 @@ Public Class InstrumentsValidator
     ''' Names over 50 characters keep their first 50 and are logged as a truncation; the log has no
     ''' document number and a DocID of 0. A Nothing name throws on .Length.
     ''' </summary>
-    Public Sub setInstrumentName(Name As String, l As List(Of ConversionStorage.Domain.ConversionLog))
+    Public Sub setInstrumentName(Name As String, logs As List(Of ConversionStorage.Domain.ConversionLog))
         If (Name.Length > 50) Then
             sName = Name.Substring(0, 50)
             Dim log As New ConversionStorage.Domain.ConversionLog
@@ -51,7 +51,7 @@ Public Class InstrumentsValidator
             log.Comment = "Truncating instrument name"
             log.ConversionSection = GlobalMethods.ConversionSections.Instruments.ToString
             log.Type = GlobalMethods.EventType.Truncation.ToString
-            l.Add(log)
+            logs.Add(log)
 
         Else
             sName = Name
@@ -59,10 +59,10 @@ Public Class InstrumentsValidator
     End Sub
 
     ''' <summary>
-    ''' Codes over 15 characters keep their first 15, so a 20-character code loses its last 5. n
+    ''' Codes over 15 characters keep their first 15, so a 20-character code loses its last 5. instrumentName
     ''' only labels the log comment so the change can be traced to its instrument.
     ''' </summary>
-    Public Sub setCode(Code As String, n As String, l As List(Of ConversionStorage.Domain.ConversionLog))
+    Public Sub setCode(Code As String, instrumentName As String, logs As List(Of ConversionStorage.Domain.ConversionLog))
         If (Code.Length > 15) Then
             sCode = Code.Substring(0, 15)
             Dim log As New ConversionStorage.Domain.ConversionLog
@@ -72,10 +72,10 @@ Public Class InstrumentsValidator
             log.NewValue = sCode
             log.Exception = ""
             log.InnerException = ""
-            log.Comment = "Truncating instrument code for " + n
+            log.Comment = "Truncating instrument code for " + instrumentName
             log.ConversionSection = GlobalMethods.ConversionSections.Instruments.ToString
             log.Type = GlobalMethods.EventType.Truncation.ToString
-            l.Add(log)
+            logs.Add(log)
         Else
             sCode = Code
         End If
