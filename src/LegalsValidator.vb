@@ -25,7 +25,7 @@ Public Class LegalsValidator
     Private sSection As String = String.Empty
     Private iSubdivisionID As Integer = 0
     Private sSurveyName As String = String.Empty
-    Private sTowhship As String = String.Empty
+    Private sTownship As String = String.Empty
 
     ''' <summary>
     ''' Zero and negative IDs are rejected here, so Validate can treat 0 as "never set".
@@ -151,7 +151,7 @@ Public Class LegalsValidator
             If Not IsNumeric(Township.Substring(0, 1)) Then
                 ConversionLogWriter.logErrorMessages(errorField, GlobalMethods.EventType.Invalid_Township.ToString.Replace("_", " "), "Township Must Start with a numeric value", errorField & " must begin with a numeric value", Township, "", logs, logTemplate)
             Else
-                sTowhship = GlobalMethods.CheckStringForLengthError(Township, errorField, 7, logs, logTemplate)
+                sTownship = GlobalMethods.CheckStringForLengthError(Township, errorField, 7, logs, logTemplate)
             End If
         End If
     End Sub
@@ -180,7 +180,7 @@ Public Class LegalsValidator
             .Sec = sSection
             .SubdivisionID = iSubdivisionID
             .SurveyName = sSurveyName
-            .Twp = sTowhship
+            .Twp = sTownship
             .Legal = sLegal
         End With
         Return l

@@ -1,5 +1,4 @@
 Imports System.Windows.Forms
-Imports ConversionReview
 Imports System.Data.SqlClient
 Imports ConversionStorage.Domain
 Imports ConversionStorage
@@ -68,16 +67,16 @@ Public Class MarriageLicensesValidator
     Dim sMailToZip As String = String.Empty
     Dim sCeremonyPerformedBy As String = String.Empty
 
-    'MarrigeType
-    Dim iMarrigeType As Integer = 0   'Sets default value - Needs to be changed if it cannot be NULL
-    Dim sMarrigeType As String = String.Empty
+    'MarriageType
+    Dim iMarriageType As Integer = 0   'Sets default value - Needs to be changed if it cannot be NULL
+    Dim sMarriageType As String = String.Empty
 
     ''' <summary>
     ''' Boolean fields initialised to Nothing hold False. A flag whose setter is never called is
     ''' stored as False.
     ''' </summary>
     Dim bAreApplicantsRelated As Boolean = Nothing
-    Dim iHadCounceling As Boolean = Nothing
+    Dim bHadCounseling As Boolean = Nothing
     Dim bFiveDayWaiver As Boolean = Nothing
     Dim bThreeDayWaiver As Boolean = Nothing
     Dim bIsResident As Boolean = Nothing
@@ -221,12 +220,12 @@ Public Class MarriageLicensesValidator
         End If
     End Sub
 
-    Public Sub setReturnedDate(ByVal sReturnDate As Nullable(Of Date), ByRef logs As List(Of ConversionLog), ByVal logTemplate As ConversionLog)
+    Public Sub setReturnedDate(ByVal ReturnedDate As Nullable(Of Date), ByRef logs As List(Of ConversionLog), ByVal logTemplate As ConversionLog)
         ' A returned date before 1/1/1753 throws ArgumentOutOfRangeException instead of being
         ' logged, so the caller must catch it or the record stops. Nothing is ignored.
-        If Not IsNothing(sReturnDate) And Not sReturnDate.Equals(Nothing) Then
-            If IsDate(sReturnDate) AndAlso sReturnDate >= DateValue("1/1/1753") Then
-                dtReturnedDate = sReturnDate
+        If Not IsNothing(ReturnedDate) And Not ReturnedDate.Equals(Nothing) Then
+            If IsDate(ReturnedDate) AndAlso ReturnedDate >= DateValue("1/1/1753") Then
+                dtReturnedDate = ReturnedDate
             Else
                 Throw New System.ArgumentOutOfRangeException("ReturnDate", "Invalid Return date")
 
@@ -279,7 +278,7 @@ Public Class MarriageLicensesValidator
     End Sub
 
     Public Sub setHadCounseling(ByVal boolValue As Boolean)
-        iHadCounceling = boolValue
+        bHadCounseling = boolValue
 
     End Sub
 
@@ -303,15 +302,15 @@ Public Class MarriageLicensesValidator
         End If
     End Sub
 
-    Public Sub setRecordedDate(ByVal sRecDate As Date, ByRef logsList As List(Of ConversionStorage.Domain.ConversionLog), ByVal logTemplate As ConversionStorage.Domain.ConversionLog)
-        ' sRecDate is a plain Date, so IsNothing is always False here and Equals(Nothing) compares
+    Public Sub setRecordedDate(ByVal RecordedDate As Date, ByRef logsList As List(Of ConversionStorage.Domain.ConversionLog), ByVal logTemplate As ConversionStorage.Domain.ConversionLog)
+        ' RecordedDate is a plain Date, so IsNothing is always False here and Equals(Nothing) compares
         ' against Date.MinValue. A date left at its default of 1/1/0001 is skipped with no log
         ' entry. Any other date before 1/1/1753 is logged and leaves RecordedDate unchanged.
-        If Not IsNothing(sRecDate) And Not sRecDate.Equals(Nothing) Then
-            If IsDate(sRecDate) AndAlso sRecDate >= DateValue("1/1/1753") Then
-                dtRecordedDate = sRecDate
+        If Not IsNothing(RecordedDate) And Not RecordedDate.Equals(Nothing) Then
+            If IsDate(RecordedDate) AndAlso RecordedDate >= DateValue("1/1/1753") Then
+                dtRecordedDate = RecordedDate
             Else
-                ConversionLogWriter.logErrorMessages("RecordedDate", GlobalMethods.EventType.Invalid_Date.ToString().Replace("_", " "), "Invalid RecordedDate", "RecordedDate is an invalid format or prior to 1/1/1753, document date will not be set", sRecDate.ToString(), , logsList, logTemplate)
+                ConversionLogWriter.logErrorMessages("RecordedDate", GlobalMethods.EventType.Invalid_Date.ToString().Replace("_", " "), "Invalid RecordedDate", "RecordedDate is an invalid format or prior to 1/1/1753, document date will not be set", RecordedDate.ToString(), , logsList, logTemplate)
             End If
         End If
     End Sub
@@ -366,7 +365,7 @@ Public Class MarriageLicensesValidator
 
     Public Sub setMarriageType(ByVal Type As String, Optional ByRef logs As List(Of ConversionStorage.Domain.ConversionLog) = Nothing, Optional ByVal logTemplate As ConversionStorage.Domain.ConversionLog = Nothing)
         If Not String.IsNullOrEmpty(Type) Then
-            sMarrigeType = GlobalMethods.CheckStringForLengthError(Type, "MarrType", 50, logs, logTemplate)
+            sMarriageType = GlobalMethods.CheckStringForLengthError(Type, "MarrType", 50, logs, logTemplate)
         End If
 
     End Sub
@@ -415,7 +414,7 @@ Public Class MarriageLicensesValidator
         marrLicense.IssuedBy = iIssuedBy
         marrLicense.IssuedByTitle = sIssuedByTitle
         marrLicense.IssuedByCounty = sIssuedByCounty
-        marrLicense.CeremonyType = sMarrigeType
+        marrLicense.CeremonyType = sMarriageType
         marrLicense.AreApplicantsRelated = bAreApplicantsRelated
         marrLicense.MaritalStatus = sMaritalStatus
         marrLicense.HowRelated = sHowRelated
@@ -429,7 +428,7 @@ Public Class MarriageLicensesValidator
         marrLicense.ResidenceCity = sResidenceCity
         marrLicense.ResidenceState = iResidenceState
         marrLicense.ResidenceZip = sResidenceZip
-        marrLicense.HadCounciling = iHadCounceling
+        marrLicense.HadCounciling = bHadCounseling
         marrLicense.IssueDate = dtIssueDate
         marrLicense.MarriageLocation = sMarriageLocation
         marrLicense.RecordedDate = dtRecordedDate
