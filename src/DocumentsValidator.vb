@@ -349,16 +349,16 @@ Public Class DocumentsValidator
     End Function
 
     ''' <summary>
-    ''' d becomes the DocumentId of the link row. A result is always returned, even when iInst is 0
+    ''' docID becomes the DocumentId of the link row. A result is always returned, even when iInst is 0
     ''' or book, page and volume were never set.
     ''' </summary>
-    Public Function ValidateDocInstrument(ByVal d As Integer) As DocumentInstrument
-        Dim i As New DocumentInstrument
-        i.DocumentId = d
-        i.InstrumentId = iInst
-        i.Book = sBook
-        i.Page = sPage
-        i.VolCert = sVolCert
-        Return (i)
+    Public Function ValidateDocInstrument(ByVal docID As Integer) As DocumentInstrument
+        Dim docInstrument As New DocumentInstrument
+        docInstrument.DocumentId = docID
+        docInstrument.InstrumentId = iInst
+        docInstrument.Book = sBook
+        docInstrument.Page = sPage
+        docInstrument.VolCert = sVolCert
+        Return (docInstrument)
     End Function
 End Class

@@ -162,8 +162,8 @@ Public Class LegalsValidator
         If iDocID = Nothing Then
             Throw New ArgumentException("DocID needs to be set!")
         End If
-        Dim l As New ConversionStorage.Domain.Legal
-        With l
+        Dim legal As New ConversionStorage.Domain.Legal
+        With legal
             .DocID = iDocID
             .AbstractNumber = iAbstractNumber
             .Block = sBlock
@@ -183,7 +183,7 @@ Public Class LegalsValidator
             .Twp = sTownship
             .Legal = sLegal
         End With
-        Return l
+        Return legal
     End Function
 
 End Class

@@ -119,23 +119,23 @@ Public Class MarriagePartyParentsValidator
         ' PartyID stays at 0 until setPartyID is called, so building a parent without a party link
         ' throws here.
         If Me.PartyID = Nothing Then Throw New NullReferenceException("The PartyID cannot be null")
-        Dim mPPType As New ConversionStorage.Domain.MarriagePartyParent
+        Dim parent As New ConversionStorage.Domain.MarriagePartyParent
 
-        mPPType.PartyID = Me.PartyID
-        mPPType.Type = Me.partyParentType
-        mPPType.FirstName = Me.FirstName
-        mPPType.MiddleName = Me.MiddleName
-        mPPType.LastName = Me.LastName
-        mPPType.FullName = Me.FullName
-        mPPType.MaidenName = Me.MaidenName
-        mPPType.POB = Me.POB
-        mPPType.Location = Me.Location
-        mPPType.Address = Me.Address
-        mPPType.City = Me.City
-        mPPType.State = Me.State
-        mPPType.Zip = Me.Zip
+        parent.PartyID = Me.PartyID
+        parent.Type = Me.partyParentType
+        parent.FirstName = Me.FirstName
+        parent.MiddleName = Me.MiddleName
+        parent.LastName = Me.LastName
+        parent.FullName = Me.FullName
+        parent.MaidenName = Me.MaidenName
+        parent.POB = Me.POB
+        parent.Location = Me.Location
+        parent.Address = Me.Address
+        parent.City = Me.City
+        parent.State = Me.State
+        parent.Zip = Me.Zip
 
-        Return mPPType
+        Return parent
     End Function
 
 End Class
