@@ -2,7 +2,6 @@ Imports System.Data.SqlClient
 Imports System.IO
 Imports ConversionStorage
 Imports ConversionStorage.Domain
-Imports ConversionStorage.Domain.Characteristics
 
 Partial Module modMain
 

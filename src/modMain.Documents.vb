@@ -2,7 +2,6 @@ Imports System.Data.SqlClient
 Imports ConversionStorage
 Imports ConversionStorage.DataController
 Imports ConversionStorage.Domain
-Imports BrateNoSecUtil.HashingUtil
 Imports Microsoft.VisualBasic.FileIO
 
 Partial Module modMain

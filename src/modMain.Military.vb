@@ -1,8 +1,6 @@
-Imports ConversionLoader
 Imports System.Data.SqlClient
 Imports Microsoft.VisualBasic.FileIO
 Imports ConversionStorage.DataController
-Imports ConversionStorage.DataEnums
 Imports ConversionStorage.Domain
 
 Imports DocuProSecUtil

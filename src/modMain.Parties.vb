@@ -1,7 +1,6 @@
 Imports System.Data.Odbc
 Imports ConversionStorage
 Imports ConversionStorage.Domain
-Imports ConversionReview
 
 Partial Module modMain
 
