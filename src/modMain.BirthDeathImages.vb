@@ -14,31 +14,31 @@ Partial Module modMain
     ''' department\year\month\day and registers every page. Multi-page files are split into one file
     ''' per page.
     ''' </summary>
-    Sub ProcessBDImages(datareader As Object, sqlConnectuin As SqlClient.SqlConnection, commandDestination As SqlClient.SqlCommand, srcFolder As String, destFolder As String, cpmv As GlobalMethods.CopyOrMoveImage, logs As List(Of ConversionLog))
-        Dim cpmvImages As GlobalMethods.CopyOrMoveImage
+    Sub ProcessBDImages(datareader As Object, sqlConnection As SqlClient.SqlConnection, commandDestination As SqlClient.SqlCommand, srcFolder As String, destFolder As String, copyOrMove As GlobalMethods.CopyOrMoveImage, logs As List(Of ConversionLog))
+        Dim copyOrMoveImages As GlobalMethods.CopyOrMoveImage
         Dim RecordDate As Date
-        Dim iPgCount As Integer
+        Dim iDeptID As Integer
         Dim img As List(Of ConversionStorage.Domain.Image)
         Dim deptname As String
-        Dim st As String
-        Dim DESTINATION As String
+        Dim imagesPath As String
+        Dim srcImagesRoot As String
         Dim sqlCmd As New SqlClient.SqlCommand
         Dim sSQL As String
         ' The document of this row of the images table, named by its number as the caller names it.
         Dim sDocIDs() As String = {GetDataField(datareader, sImageDocumentNumField)}
         Dim iDocID As Integer
 
-        sqlCmd.Connection = sqlConnectuin
+        sqlCmd.Connection = sqlConnection
 
-        DESTINATION = frmMain.txtSrcImages.Text & String.Empty
-        Dim iEndsWithSlashIndex As Integer
+        srcImagesRoot = frmMain.txtSrcImages.Text & String.Empty
+        Dim iAddSlash As Integer
 
         ' An empty path gets no separator, so a later path stays relative. Otherwise "C:\img"
         ' becomes "C:\img\" and a trailing slash is never doubled.
-        If String.IsNullOrEmpty(DESTINATION) OrElse DESTINATION.EndsWith("\") Then
-            iEndsWithSlashIndex = 0
+        If String.IsNullOrEmpty(srcImagesRoot) OrElse srcImagesRoot.EndsWith("\") Then
+            iAddSlash = 0
         Else
-            iEndsWithSlashIndex = 1
+            iAddSlash = 1
         End If
 
         Dim ImportPgName As String
@@ -58,21 +58,21 @@ Partial Module modMain
         Dim img22 As ConversionStorage.Domain.Image
         Dim sSinglePgFileName As String
 
-        If iEndsWithSlashIndex <> 0 Then DESTINATION = DESTINATION & "\"
+        If iAddSlash <> 0 Then srcImagesRoot = srcImagesRoot & "\"
 
         If frmMain.radMove.Checked Then
-            cpmvImages = GlobalMethods.CopyOrMoveImage.Move
+            copyOrMoveImages = GlobalMethods.CopyOrMoveImage.Move
         ElseIf frmMain.radCopySkip.Checked Then
-            cpmvImages = GlobalMethods.CopyOrMoveImage.CopySkip
+            copyOrMoveImages = GlobalMethods.CopyOrMoveImage.CopySkip
         Else
-            cpmvImages = GlobalMethods.CopyOrMoveImage.CopyOverwrite
+            copyOrMoveImages = GlobalMethods.CopyOrMoveImage.CopyOverwrite
         End If
 
         sSQL = "SELECT OptionValue FROM Options WHERE OptionKey = 'resource_path'"
         sqlCmd.CommandText = sSQL
-        st = sqlCmd.ExecuteScalar & "\Images\"
+        imagesPath = sqlCmd.ExecuteScalar & "\Images\"
 
-        iDocID = GlobalMethods.GetKeyId(sqlConnectuin, sDocIDs(0))
+        iDocID = GlobalMethods.GetKeyId(sqlConnection, sDocIDs(0))
         sSQL = "SELECT DepartmentID FROM Documents WHERE DocID = @DocID"
         sqlCmd.CommandText = sSQL
         sqlCmd.Parameters.AddWithValue("@DocID", iDocID)
@@ -81,10 +81,10 @@ Partial Module modMain
 
         ' Val turns an empty or non-numeric result into 0. The number is the DepartmentID passed
         ' to GetDeptName.
-        iPgCount = CInt(Val(sqlCmd.ExecuteScalar & ""))
+        iDeptID = CInt(Val(sqlCmd.ExecuteScalar & ""))
 
-        deptname = GlobalMethods.GetDeptName(sqlConnectuin, iPgCount)
-        RecordDate = GlobalMethods.GetRecordDate(sqlConnectuin, iDocID)
+        deptname = GlobalMethods.GetDeptName(sqlConnection, iDeptID)
+        RecordDate = GlobalMethods.GetRecordDate(sqlConnection, iDocID)
         ' In the Format pattern "\\" is a literal backslash, giving folders of department, year,
         ' month abbreviation and day.
         ImportPgName = deptname & "\" & Format(RecordDate, "yyyy\\MMM\\dd")
@@ -92,16 +92,16 @@ Partial Module modMain
         For Each sDocID In sDocIDs    'for each file copy the corresponding image(s) and import it for the preprocessor
 
             imgFN = sDocID
-            iPageCount = GlobalMethods.GetDocPages(sqlConnectuin, iDocID)
+            iPageCount = GlobalMethods.GetDocPages(sqlConnection, iDocID)
             imgFN = imgFN & ".TIF"
             ' New pages number on from the pages already stored, starting at the count plus one.
             iPageCount = iPageCount + 1
             oTiff = New ZENRATORImaging.TIFFUtility
 
-            sSourceFolder = DESTINATION & srcFolder & "\"
+            sSourceFolder = srcImagesRoot & srcFolder & "\"
 
             If File.Exists(sSourceFolder & imgFN) Then
-                bmpTemp = Bitmap.FromFile(DESTINATION & srcFolder & "\" & imgFN)
+                bmpTemp = Bitmap.FromFile(srcImagesRoot & srcFolder & "\" & imgFN)
                 iFrameCount = bmpTemp.GetFrameCount(FrameDimension.Page)
                 bmpTemp.Dispose()
 
@@ -126,7 +126,7 @@ Partial Module modMain
                         img1 = img2.Validate()
                         ' Split page files are always moved, whatever copy or move option is
                         ' chosen. Missing pages are skipped.
-                        If File.Exists(sSourceFolder & sPgFileName) Then SetAndMoveImages(img1, sSourceFolder & sPgFileName, st & ImportPgName, sqlConnectuin, GlobalMethods.CopyOrMoveImage.Move)
+                        If File.Exists(sSourceFolder & sPgFileName) Then SetAndMoveImages(img1, sSourceFolder & sPgFileName, imagesPath & ImportPgName, sqlConnection, GlobalMethods.CopyOrMoveImage.Move)
                     Next
                 Else
                     sSingleRelFilepath = srcFolder.Substring(srcFolder.IndexOf("\") + 1, srcFolder.Length - (srcFolder.IndexOf("\") + 1))
@@ -142,7 +142,7 @@ Partial Module modMain
 
                     ' A single-frame file keeps its original name on disk and follows the chosen
                     ' copy or move option.
-                    SetAndMoveImages(img22, sSourceFolder & imgFN, st & ImportPgName, sqlConnectuin, cpmvImages)
+                    SetAndMoveImages(img22, sSourceFolder & imgFN, imagesPath & ImportPgName, sqlConnection, copyOrMoveImages)
 
                 End If
 
