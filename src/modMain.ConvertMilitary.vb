@@ -12,7 +12,7 @@ Partial Module modMain
         Dim dtMilitaryDischarge As New DataTable
         Dim cmdSource, cmdCount, daSource
         Dim drMilitaryDischarge As Odbc.OdbcDataReader
-        Dim srcServer, srcImagePath As String
+        Dim resourceImagePath As String
         Dim strSourceTable As String = String.Empty
         Dim CopyOrMoveImages As GlobalMethods.CopyOrMoveImage
         Dim conversionStatus As Status
@@ -53,7 +53,7 @@ Partial Module modMain
         cmdSQLInsert.CommandText = strQuery
         ' The image root comes from the destination's Options table, e.g. "C:\Res" gives
         ' "C:\Res\Images\". A null result still yields "\Images\".
-        srcImagePath = CStr(cmdSQLInsert.ExecuteScalar() & "\Images\")
+        resourceImagePath = cmdSQLInsert.ExecuteScalar() & "\Images\"
 
         'Build CMD query to bring back all the records from the source table.
         strQuery = "SELECT * FROM " & strSourceTable
@@ -90,7 +90,7 @@ Partial Module modMain
                             cmdSQLInsert, conversionStatus, _
                             conversionLogList, _
                             destImagePath + militarySourceImageFolder, _
-                            srcImagePath, CopyOrMoveImages)
+                            resourceImagePath, CopyOrMoveImages)
 
         End While
 
