@@ -27,18 +27,18 @@ Partial Module modMain
         Dim docInstCode As String = String.Empty
         Dim docInstID As Integer = 0
         Dim fieldId As String = String.Empty
-        Dim statusMessage As String = String.Empty
+        Dim saveType As String = String.Empty
         Dim totalPaid As Decimal
 
         Dim pages As String
         Dim notes As String
 
         ' The mode is read from the form once. The literals here must match the later comparisons
-        ' on statusMessage, which choose between insert and update.
+        ' on saveType, which choose between insert and update.
         If frmMain.radAddDocs.Checked Then
-            statusMessage = "Add Records"
+            saveType = "Add Records"
         Else
-            statusMessage = "Update Records"
+            saveType = "Update Records"
         End If
 
         ' fieldId is set before each step so the catch block can report which field was being
@@ -206,7 +206,7 @@ Partial Module modMain
             fieldId = "CreateDate"
             ' The create date is set only in add mode, so updates keep the stored value. With no
             ' field configured, today's date without a time is used.
-            If statusMessage = "Add Records" Then
+            If saveType = "Add Records" Then
                 If Not String.IsNullOrEmpty(createDateTimeField) Then
                     docValidator.setCreateDateTime(GlobalMethods.GetDataFieldAsDateTime(dataReader, createDateTimeField, logsList, conversionLog), logsList, conversionLog)
                 Else
@@ -278,7 +278,7 @@ Partial Module modMain
             totalPaid = docValidation.Paid
 
             'Use the validator to verify the doc record data.
-            If statusMessage = "Update Records" Then
+            If saveType = "Update Records" Then
                 status.UpdateStatus("Updating existing doc " & DocNumber, StatusMode:=False)
                 ' Number and department must both match an existing document. Otherwise the miss
                 ' is logged and nothing is updated.
@@ -326,8 +326,7 @@ Partial Module modMain
                             .CreateDateTime = Now,
                             .Amount = totalPaid
                         }
-                    Dim receipts As ConversionStorage.Domain.Receipt = receiptItem
-                    ConversionStorage.DataController.receipt.StoreReceipt(receipts)
+                    ConversionStorage.DataController.receipt.StoreReceipt(receiptItem)
                     ' The new receipt id must be on docValidation before InsertDocRecord runs, so
                     ' the inserted document links to it.
                     receiptId = GlobalMethods.GetNewRecordID(sqlDestConnection, "Receipts")
@@ -341,14 +340,13 @@ Partial Module modMain
                     Dim gfiFileNumber As String = GlobalMethods.GetDataField(dataReader, sDocLinkKeyField)
                     ' Links the new DocID to the source row's link key value.
                     Dim convKey As New ConversionKey With {.DocID = docID, .DocumentID = gfiFileNumber, .Department = String.Empty, .AttachmentID = String.Empty}
-                    Dim aConversionkey As ConversionKey = convKey
-                    ConversionKeyProvider.StoreConversionKey(aConversionkey)
+                    ConversionKeyProvider.StoreConversionKey(convKey)
 
                     Dim docInstrumentValidation = docValidator.ValidateDocInstrument(docID)
                     Dim docInstrumentInsert As DocumentInstrument = docInstrumentValidation
                     DocumentInstruments.StoreDocumentInstrument(docInstrumentInsert)
 
-                    GlobalMethods.InsertEventLogs(sqlDestConnection, docID, conversionLog.DocNumber, 1, 0)
+                    GlobalMethods.InsertEventLogs(sqlDestConnection, docID, conversionLog.DocNumber, GlobalMethods.EventLogsType.Add_Document, 0)
                     If totalPaid > 0 Then
                         GlobalMethods.InsertFees(sqlDestConnection, receiptId, docID, docInstrumentInsert.InstrumentId, departmentId, totalPaid)
                     End If
