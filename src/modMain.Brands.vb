@@ -278,9 +278,8 @@ Partial Module modMain
 					' and total match the filing being inserted.
 					newReceipt.ReceiptDateTime = newDocument.RecordDateTime
 					newReceipt.Amount = tempDecimal
-					Dim currentReceipt As ConversionStorage.Domain.Receipt = newReceipt
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.receipt.StoreReceipt(currentReceipt)
+					ConversionStorage.DataController.receipt.StoreReceipt(newReceipt)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 					' The ID is fetched right after StoreReceipt so that it belongs to this
 					' receipt. It is set on the document before InsertDocRecord so the inserted
@@ -303,14 +302,13 @@ Partial Module modMain
 					newKey.DocumentID = currentLog.DocNumber
 					newKey.Department = "Brands"
 					newKey.AttachmentID = String.Empty
-					Dim convKey As ConversionStorage.Domain.ConversionKey = newKey
-					ConversionStorage.DataController.ConversionKeyProvider.StoreConversionKey(convKey)
+					ConversionStorage.DataController.ConversionKeyProvider.StoreConversionKey(newKey)
 
 					' The instrument can only be validated once docID exists, so it is built and
 					' stored after the document insert and before the event log entry.
 					addedDocInstrument = modelValidator.ValidateDocInstrument(docID)
 					ConversionStorage.DataController.DocumentInstruments.StoreDocumentInstrument(addedDocInstrument)
-					InsertEventLogs(sqlDestConnection, docID, currentLog.DocNumber, 1, 0)
+					InsertEventLogs(sqlDestConnection, docID, currentLog.DocNumber, EventLogsType.Add_Document, 0)
 				End If
 
 			End If
