@@ -19,7 +19,7 @@ Partial Module modMain
                         ByVal srcPath As String, ByVal destPath As String, _
                         ByVal copyMoveType As GlobalMethods.CopyOrMoveImage)
 
-        Dim birthAndDeathClass As DocumentsValidator = New DocumentsValidator()
+        Dim docValidator As DocumentsValidator = New DocumentsValidator()
         Dim birthAndDeathValidator As BirthAndDeathValidator = New BirthAndDeathValidator()
 
         Dim docKeyID As Decimal
@@ -37,14 +37,14 @@ Partial Module modMain
         Try
             deptID = GlobalMethods.GetDepartmentID(sqlDestConnection, MILITART_DISCH_DEPT_NAME)
 
-            birthAndDeathClass.setDepartmentID(deptID)
+            docValidator.setDepartmentID(deptID)
 
             docNumber = GetDataField(dataReader, militaryDocNumField)
             ' Set before cleaning, so any log raised by cleanText carries the raw number as read
             ' from the source record.
             logEntry.DocNumber = docNumber
             docNumber = Cleaner.cleanText(docNumber, logsList, logEntry)
-            birthAndDeathClass.setDocNumber(docNumber)
+            docValidator.setDocNumber(docNumber)
             status.UpdateStatus("Converting Military Discharge " & docNumber, False)
 
             ' A bad filing date is handled inside this block, so it does not stop the rest of the
@@ -52,27 +52,27 @@ Partial Module modMain
             Try
                 Dim filingDate As String = GetDataField(dataReader, militaryFileDateField)
                 If Not String.IsNullOrEmpty(filingDate) Then
-                    Dim MIlingD As Date = GlobalMethods.ParseDateTime(filingDate, "FilingDate", logsList, logEntry, String.Empty)
-                    birthAndDeathClass.setRecordingDateTime(MIlingD, DEFAULT_DATE, logsList, logEntry)
+                    Dim parsedFilingDate As Date = GlobalMethods.ParseDateTime(filingDate, "FilingDate", logsList, logEntry, String.Empty)
+                    docValidator.setRecordingDateTime(parsedFilingDate, DEFAULT_DATE, logsList, logEntry)
                 Else
                     ' A blank filing date is not an error. The record is kept with DEFAULT_DATE
                     ' and the substitution is written to the log.
                     frmMain.WriteLogEntry("Doc#: " & docNumber & " Blank Filing Date using: " & DEFAULT_DATE)
-                    birthAndDeathClass.setRecordingDateTime(DEFAULT_DATE, DEFAULT_DATE, logsList, logEntry)
+                    docValidator.setRecordingDateTime(DEFAULT_DATE, DEFAULT_DATE, logsList, logEntry)
                 End If
             Catch ex As Exception
                 ' Parsing failed, so no date is passed. DEFAULT_DATE is supplied as the fallback
                 ' value.
-                birthAndDeathClass.setRecordingDateTime(Nothing, DEFAULT_DATE, logsList, logEntry)
+                docValidator.setRecordingDateTime(Nothing, DEFAULT_DATE, logsList, logEntry)
             End Try
 
-            birthAndDeathClass.setDocumentDate(GetDataFieldAsDate(dataReader, militaryDischargeDateField, logsList, logEntry, DATE_FORMAT), logsList, logEntry)
+            docValidator.setDocumentDate(GetDataFieldAsDate(dataReader, militaryDischargeDateField, logsList, logEntry, DATE_FORMAT), logsList, logEntry)
             ' The service number note is added only when the field has a value. This keeps an
             ' empty "Service#: " note out of the record.
             If Not String.IsNullOrEmpty(GetDataField(dataReader, militaryServiceNumberField)) Then
-                birthAndDeathClass.setNotes("Service#: " & GetDataField(dataReader, militaryServiceNumberField), logsList, logEntry)
+                docValidator.setNotes("Service#: " & GetDataField(dataReader, militaryServiceNumberField), logsList, logEntry)
             End If
-            birthAndDeathClass.setNotes(GetDataField(dataReader, militaryCommentsField), logsList, logEntry)
+            docValidator.setNotes(GetDataField(dataReader, militaryCommentsField), logsList, logEntry)
             If Not String.IsNullOrEmpty(GetDataField(dataReader, militaryDischargeTypeField)) Then
                 Dim dischargeType As String = GetDataField(dataReader, militaryDischargeTypeField)
                 ' The comparisons are exact and case-sensitive. An unlisted code, such as "h", is
@@ -93,15 +93,15 @@ Partial Module modMain
                 ElseIf dischargeType.Equals("UN") Then
                     dischargeType = "UNKNOWN"
                 End If
-                birthAndDeathClass.setNotes(("DischargeType: " & dischargeType), logsList, logEntry)
+                docValidator.setNotes(("DischargeType: " & dischargeType), logsList, logEntry)
             End If
             If Not String.IsNullOrEmpty(GetDataField(dataReader, militaryDateOfBirthField)) Then
-                birthAndDeathClass.setNotes("DOB: " & GetDataField(dataReader, militaryDateOfBirthField), logsList, logEntry)
+                docValidator.setNotes("DOB: " & GetDataField(dataReader, militaryDateOfBirthField), logsList, logEntry)
             End If
             If Not String.IsNullOrEmpty(GetDataField(dataReader, militarySSNField)) Then
-                birthAndDeathClass.setNotes("SSN: " & GetDataField(dataReader, militarySSNField), logsList, logEntry)
+                docValidator.setNotes("SSN: " & GetDataField(dataReader, militarySSNField), logsList, logEntry)
             End If
-            birthAndDeathClass.setInstrumentCode(sqlDestConnection, militaryInstrumentTypeCode, logsList, logEntry)
+            docValidator.setInstrumentCode(sqlDestConnection, militaryInstrumentTypeCode, logsList, logEntry)
 
             Dim isVol As Boolean = True
 
@@ -113,34 +113,34 @@ Partial Module modMain
                 ' Book, page and volume are set only when the certificate or page field has a
                 ' value. The book is taken from the certificate field, not the book field.
                 If (Not String.IsNullOrEmpty(certNum)) Or (Not String.IsNullOrEmpty(pageNum)) Then
-                    birthAndDeathClass.setBook(certNum, logsList, logEntry)
-                    birthAndDeathClass.setPage(pageNum, logsList, logEntry)
-                    birthAndDeathClass.setVolume(volNum, logsList, logEntry)
+                    docValidator.setBook(certNum, logsList, logEntry)
+                    docValidator.setPage(pageNum, logsList, logEntry)
+                    docValidator.setVolume(volNum, logsList, logEntry)
                 End If
             Else
-                birthAndDeathClass.setBook(volNum, logsList, logEntry)
-                birthAndDeathClass.setPage(pageNum, logsList, logEntry)
+                docValidator.setBook(volNum, logsList, logEntry)
+                docValidator.setPage(pageNum, logsList, logEntry)
             End If
 
-            birthAndDeathClass.setDateReturned(GetDataFieldAsDate(dataReader, militaryReturnDateField, logsList, logEntry), logsList, logEntry)
-            birthAndDeathClass.setReturnTo(GetDataField(dataReader, militaryReturnToField), logsList, logEntry)
-            birthAndDeathClass.setReturnAdd1(GetDataField(dataReader, militaryReturnAdd1Field), logsList, logEntry)
-            birthAndDeathClass.setReturnAdd2(GetDataField(dataReader, militaryReturnAdd2Field), logsList, logEntry)
+            docValidator.setDateReturned(GetDataFieldAsDate(dataReader, militaryReturnDateField, logsList, logEntry), logsList, logEntry)
+            docValidator.setReturnTo(GetDataField(dataReader, militaryReturnToField), logsList, logEntry)
+            docValidator.setReturnAdd1(GetDataField(dataReader, militaryReturnAdd1Field), logsList, logEntry)
+            docValidator.setReturnAdd2(GetDataField(dataReader, militaryReturnAdd2Field), logsList, logEntry)
             Dim retCity As String = GetDataField(dataReader, militaryReturnCityField)
             Dim retState As String = GlobalMethods.GetStateCode(sqlDestConnection, GetDataField(dataReader, militaryReturnStateField))
-            birthAndDeathClass.setReturnState(retState, logsList, logEntry)
-            birthAndDeathClass.setReturnCity(retCity, logsList, logEntry)
-            birthAndDeathClass.setReturnZip(GetDataField(dataReader, militaryReturnZipField), logsList, logEntry)
-            birthAndDeathClass.setPages(GetDataFieldAsInteger(dataReader, militaryPagesField, logsList, logEntry), logsList, logEntry)
+            docValidator.setReturnState(retState, logsList, logEntry)
+            docValidator.setReturnCity(retCity, logsList, logEntry)
+            docValidator.setReturnZip(GetDataField(dataReader, militaryReturnZipField), logsList, logEntry)
+            docValidator.setPages(GetDataFieldAsInteger(dataReader, militaryPagesField, logsList, logEntry), logsList, logEntry)
 
             ' Validate builds the Document from every value set above, so all setters must run
             ' before this call.
-            Dim doc As Document = birthAndDeathClass.Validate(logsList)
+            Dim doc As Document = docValidator.Validate(logsList)
             If InsertDocRecord(sqlDestConnection, doc) > 0 Then
                 ' The new document ID must be fetched before the instrument, parties and images
                 ' are written, since all of them are keyed on it.
                 docID = GetNewRecordID(sqlDestConnection, "Documents")
-                Dim docInst As DocumentInstrument = birthAndDeathClass.ValidateDocInstrument(docID)
+                Dim docInst As DocumentInstrument = docValidator.ValidateDocInstrument(docID)
                 DocumentInstruments.StoreDocumentInstrument(docInst)
 
                 InsertEventLogs(sqlDestConnection, docID, logEntry.DocNumber, EventLogsType.Add_Document, EventLogsSection.ProcessMLMilitary)
