@@ -29,13 +29,13 @@ Partial Module modMain
             ' still handled.
             If Not String.IsNullOrEmpty(vetFullName) Then
                 'Add the grantee
-                Dim sqlParty As New PartiesValidator
-                sqlParty.setPartyName(vetFullName, logsList, oConLog)
-                sqlParty.setSortOrder(1, logsList, oConLog)
-                sqlParty.setPartyType(PartiesValidator.PartyType.Grantee)
-                sqlParty.setDocID(iDocId)
+                Dim granteeValidator As New PartiesValidator
+                granteeValidator.setPartyName(vetFullName, logsList, oConLog)
+                granteeValidator.setSortOrder(1, logsList, oConLog)
+                granteeValidator.setPartyType(PartiesValidator.PartyType.Grantee)
+                granteeValidator.setDocID(iDocId)
                 Dim objParty As New ConversionStorage.Domain.Party
-                objParty = sqlParty.Validate
+                objParty = granteeValidator.Validate
 
                 ' A party that fails validation returns Nothing and is simply not stored.
                 If Not objParty Is Nothing Then
@@ -64,14 +64,14 @@ Partial Module modMain
                     Case "USCG"
                         strMilitaryBranch = "US COAST GUARD"
                 End Select
-                Dim sqlParty2 As New PartiesValidator
-                sqlParty2.setPartyName(strMilitaryBranch, logsList, oConLog)
-                sqlParty2.setSortOrder(1, logsList, oConLog)
-                sqlParty2.setPartyType(PartiesValidator.PartyType.Grantor)
-                sqlParty2.setDocID(iDocId)
+                Dim grantorValidator As New PartiesValidator
+                grantorValidator.setPartyName(strMilitaryBranch, logsList, oConLog)
+                grantorValidator.setSortOrder(1, logsList, oConLog)
+                grantorValidator.setPartyType(PartiesValidator.PartyType.Grantor)
+                grantorValidator.setDocID(iDocId)
 
                 Dim objParty As New ConversionStorage.Domain.Party
-                objParty = sqlParty2.Validate
+                objParty = grantorValidator.Validate
 
                 If Not objParty Is Nothing Then
 
@@ -133,7 +133,7 @@ Partial Module modMain
             adp.SelectCommand = odbcCmd
             adp.SelectCommand.CommandTimeout = 0
             adp.Fill(data)
-            iCount = CInt(data.Rows.Count)
+            iCount = data.Rows.Count
         End If
 
 
