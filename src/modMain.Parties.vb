@@ -86,10 +86,10 @@ Partial Module modMain
         Dim docNumber As String = String.Empty
         Dim docInstrCode As String
         Dim grantorArray() As String
-        Dim grantor2 As String
+        Dim grantorNames As String
         Dim grantorTitle As String
         Dim granteeArray() As String
-        Dim grantee2 As String
+        Dim granteeNames As String
         Dim granteeTitle As String
         Dim titleArray() As String
         Dim docID As Integer
@@ -117,14 +117,14 @@ Partial Module modMain
             If docID > 0 Then
                 status.UpdateStatus("Converting Parties for Doc#: " & docNumber, False)
                 'Write Grantor Name
-                grantor2 = GlobalMethods.GetDataField(dataReader, sGrantorNameField)
+                grantorNames = GlobalMethods.GetDataField(dataReader, sGrantorNameField)
 
-                If Not String.IsNullOrEmpty(grantor2) Then
+                If Not String.IsNullOrEmpty(grantorNames) Then
                     ' Names are "!"-delimited, and titles are matched to them by position.
-                    grantorArray = grantor2.Split("!")
+                    grantorArray = grantorNames.Split("!")
 
                     'Get the starting sort order
-                    namePos = GlobalMethods.GetPartySort(sqlDestConnection, docID, 1)
+                    namePos = GlobalMethods.GetPartySort(sqlDestConnection, docID, PartiesValidator.PartyType.Grantor)
 
                     'Get Grantor Title
                     grantorTitle = GlobalMethods.GetDataField(dataReader, sGrantorTitleField)
@@ -184,15 +184,15 @@ Partial Module modMain
                 End If
 
                 'Write Grantee Name
-                grantee2 = GlobalMethods.GetDataField(dataReader, sGranteeNameField)
+                granteeNames = GlobalMethods.GetDataField(dataReader, sGranteeNameField)
 
-                If Not String.IsNullOrEmpty(grantee2) Then
+                If Not String.IsNullOrEmpty(granteeNames) Then
                     ' Grantees follow the same split, title padding and numbering as grantors,
                     ' with their own starting sort value.
-                    granteeArray = grantee2.Split("!")
+                    granteeArray = granteeNames.Split("!")
 
                     'Get the starting sort order
-                    namePos = GlobalMethods.GetPartySort(sqlDestConnection, docID, 2)
+                    namePos = GlobalMethods.GetPartySort(sqlDestConnection, docID, PartiesValidator.PartyType.Grantee)
 
                     'Get Grantee Title
                     granteeTitle = GlobalMethods.GetDataField(dataReader, sGranteeTitleField)
