@@ -171,8 +171,8 @@ Public Class ConversionLogWriter
     ''' <summary>
     ''' The entry above with no exception: the value loaded instead and the source data.
     ''' </summary>
-    Public Shared Function CreateLogEntry(ByVal template As ConversionLog, ByVal Comment As String, ByVal _defaultLoadValue As String, ByVal _currentData As String, ByVal _eventType As EventType) As ConversionLog
-        Return CreateLogEntry(template, Comment, Nothing, _defaultLoadValue, _currentData, _eventType)
+    Public Shared Function CreateLogEntry(ByVal template As ConversionLog, ByVal Comment As String, ByVal NewValue As String, ByVal OriginalValue As String, ByVal Type As EventType) As ConversionLog
+        Return CreateLogEntry(template, Comment, Nothing, NewValue, OriginalValue, Type)
     End Function
 
     Public Shared Sub logErrorMessages(ByVal fieldname As String, ByVal Type As String, ByVal comment As String, ByVal exception As String, _

@@ -603,7 +603,7 @@ Partial Public Module GlobalMethods
         Return lId
     End Function
 
-    Public Function GetCustomeFieldGroupID(ByVal con As SqlClient.SqlConnection, ByVal groupName As String) As Integer
+    Public Function GetCustomFieldGroupID(ByVal con As SqlClient.SqlConnection, ByVal groupName As String) As Integer
         Dim sMatch As String
         Dim lId As Integer
 

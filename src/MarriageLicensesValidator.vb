@@ -116,7 +116,7 @@ Public Class MarriageLicensesValidator
 
     End Sub
 
-    Public Sub setMarrigeDate(ByVal inputMarriageDate As Nullable(Of Date), ByVal defaultDate As Date, Optional ByRef logs As List(Of ConversionLog) = Nothing, Optional ByVal logTemplate As ConversionLog = Nothing)
+    Public Sub setMarriageDate(ByVal inputMarriageDate As Nullable(Of Date), ByVal defaultDate As Date, Optional ByRef logs As List(Of ConversionLog) = Nothing, Optional ByVal logTemplate As ConversionLog = Nothing)
         ' Unlike ApplicationDate, an invalid or pre-1753 marriage date is replaced by defaultDate
         ' as well as logged. Nothing leaves the current value and writes no log entry.
         If Not IsNothing(inputMarriageDate) And Not inputMarriageDate.Equals(Nothing) Then

@@ -14,7 +14,7 @@ Public Class MarriageWitnessesValidator
         Witness
         Bride
         [Default]
-        Officient
+        Officiant
     End Enum
 
     Dim WitnessID As Integer?

@@ -35,8 +35,8 @@ Partial Public Class frmMain
         marriageCeremonyCountyField = "CeremonyCounty"
         marriageCeremonyStateField = ""
         marriageReturnedDateField = ""
-        marriageRetunedByField = ""
-        marriageRetunedByTitleField = ""
+        marriageReturnedByField = ""
+        marriageReturnedByTitleField = ""
         marriageResidenceStreetField = ""
         marriageResidenceCityField = ""
         marriageResidenceStateField = ""
@@ -55,14 +55,14 @@ Partial Public Class frmMain
         marriageMailToCityField = ""
         marriageMailToStateCountryField = ""
         marriageMailToZipField = ""
-        ' CeremonyPerformedBy feeds two fields: this one and marriageOfficientNameField in the
+        ' CeremonyPerformedBy feeds two fields: this one and marriageOfficiantNameField in the
         ' officiant block below. Renaming that source column means updating both assignments.
         marriagePerformedByField = "CeremonyPerformedBy"
         ' CeremonyType supplies the marriage type; setODBCMarriageVariables reads the same field
         ' from DocType.
         marriageTypeField = "CeremonyType"
         marriageFiveDayWaiverField = ""
-        marriageHadTogetherCouncelingField = ""
+        marriageHadTogetherCounselingField = ""
         marriageAreApplicantsRelatedField = ""
         marriageHowRelatedField = ""
         marriageDocReceivedFromField = ""
@@ -314,25 +314,25 @@ Partial Public Class frmMain
         marriageWitness2PhoneField = ""
 
         '**********************
-        'marriage Officient variables
+        'marriage Officiant variables
         '**********************
 
-        marriageOfficientNameField = "CeremonyPerformedBy"
+        marriageOfficiantNameField = "CeremonyPerformedBy"
         ' The officiant's name comes from the CeremonyPerformedBy column assigned just above, the
         ' same column marriagePerformedByField reads, so the split name fields stay empty.
-        marriageOfficientFirstNameField = ""
-        marriageOfficientFirstNameField = ""
-        marriageOfficientLastNameField = ""
+        marriageOfficiantFirstNameField = ""
+        marriageOfficiantFirstNameField = ""
+        marriageOfficiantLastNameField = ""
         ' Title, street, city, state and zip come from PerformedBy-prefixed columns. County,
         ' credentials and phone stay empty.
-        marriageOfficientTitleField = "PerformedByTitle"
-        marriageOfficientAddressField = "PerformedByAddress"
-        marriageOfficientCityField = "PerformedByCity"
-        marriageOfficientCountyField = ""
-        marriageOfficientStateField = "PerformedByState"
-        marriageOfficientZipField = "PerformedByZip"
-        marriageOfficientCredentialsField = ""
-        marriageOfficientPhoneField = ""
+        marriageOfficiantTitleField = "PerformedByTitle"
+        marriageOfficiantAddressField = "PerformedByAddress"
+        marriageOfficiantCityField = "PerformedByCity"
+        marriageOfficiantCountyField = ""
+        marriageOfficiantStateField = "PerformedByState"
+        marriageOfficiantZipField = "PerformedByZip"
+        marriageOfficiantCredentialsField = ""
+        marriageOfficiantPhoneField = ""
     End Sub
     ''' <summary>
     ''' Writes the OLE DB birth mapping into the same birth fields that setODBCBirthVariables

@@ -320,7 +320,7 @@ Partial Module modMain
 			sqlCommand.Connection = sqlDestConnection
 
 			''Get Custome Field Group
-			customFieldGroupID = GetCustomeFieldGroupID(sqlDestConnection, brandsCustomFieldGroupName)
+			customFieldGroupID = GetCustomFieldGroupID(sqlDestConnection, brandsCustomFieldGroupName)
 
 			'Name
 			customFieldID = 0

@@ -75,7 +75,7 @@ Partial Module modMain
             ' document log and the conversion log.
             If String.IsNullOrEmpty(docInstCode) Then
                 frmMain.WriteDocumentLogEntry("Doc#: " & DocNumber & " DocType: " & docInstCode & " Blank Doc Type using: " & defaultLandDocType)
-                logsList.Add(ConversionLogWriter.CreateLogEntry(conversionLog, "Blank Doc Type", _defaultLoadValue:=defaultLandDocType, _currentData:=docInstCode, _eventType:=GlobalMethods.EventType.Invalid_DocType))
+                logsList.Add(ConversionLogWriter.CreateLogEntry(conversionLog, "Blank Doc Type", NewValue:=defaultLandDocType, OriginalValue:=docInstCode, Type:=GlobalMethods.EventType.Invalid_DocType))
                 docInstCode = defaultLandDocType
             End If
             docDescription = Cleaner.cleanText(GlobalMethods.GetDataField(dataReader, docInstNameField), logsList, conversionLog)
@@ -100,7 +100,7 @@ Partial Module modMain
                 If docInstID > 0 Then
                     docValidator.setInstrumentCode(sqlDestConnection, docInstCode, logsList, conversionLog)
                 Else
-                    logsList.Add(ConversionLogWriter.CreateLogEntry(conversionLog, "Invalid Doc Type", _defaultLoadValue:=defaultLandDocType, _currentData:=docInstCode, _eventType:=GlobalMethods.EventType.Invalid_DocType))
+                    logsList.Add(ConversionLogWriter.CreateLogEntry(conversionLog, "Invalid Doc Type", NewValue:=defaultLandDocType, OriginalValue:=docInstCode, Type:=GlobalMethods.EventType.Invalid_DocType))
                     docInstCode = defaultLandDocType
                     docValidator.setInstrumentCode(sqlDestConnection, defaultLandDocType, logsList, conversionLog)
                 End If
@@ -373,7 +373,7 @@ Partial Module modMain
                 ' Uses the parsed filing date directly, not the validator's default, so a blank or
                 ' failed date arrives here as Date.MinValue.
                 mLicValidator.setRecordedDate(dtRecordingTmpD, logsList, conversionLog)
-                mLicValidator.setMarrigeDate(GlobalMethods.GetDataFieldAsDate(dataReader, documentDateField, logsList, conversionLog), DEFAULT_DATE, logsList, conversionLog)
+                mLicValidator.setMarriageDate(GlobalMethods.GetDataFieldAsDate(dataReader, documentDateField, logsList, conversionLog), DEFAULT_DATE, logsList, conversionLog)
                 mLicValidator.setMailToStreet(returnAdd1, logsList, conversionLog)
                 mLicValidator.setMailToCity(GlobalMethods.GetDataField(dataReader, returnCityField), logsList, conversionLog)
                 If Not String.IsNullOrEmpty(returnState) Then

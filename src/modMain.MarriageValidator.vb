@@ -28,11 +28,11 @@ Partial Module modMain
         Dim sPerformedByTitle As String
         Dim sIssuedBy As String
         Dim sRecordedBy As String
-        Dim sReturedBy As String
+        Dim sReturnedBy As String
         Dim sHadCounseling As String
         Dim nRecordByUIN As Integer
         Dim nIssuedByUIN As Integer
-        Dim nRetunedByUIN As Integer
+        Dim nReturnedByUIN As Integer
         Dim nMailToStateUIN As Integer
 
 
@@ -70,7 +70,7 @@ Partial Module modMain
                 lResult.setApplicationDate(TempDate, logsList, logTemplate)
             End If
 
-            lResult.setMarrigeDate(GetDataFieldAsDate(dataReader, marriageDateField, logsList, logTemplate), DEFAULT_DATE, logsList, logTemplate)
+            lResult.setMarriageDate(GetDataFieldAsDate(dataReader, marriageDateField, logsList, logTemplate), DEFAULT_DATE, logsList, logTemplate)
 
             'Ceremony info
 
@@ -136,21 +136,21 @@ Partial Module modMain
 
             lResult.setReturnedDate(GetDataFieldAsDate(dataReader, marriageReturnedDateField, logsList, logTemplate), logsList, logTemplate)
 
-            sReturedBy = GetDataField(dataReader, marriageRetunedByField)
+            sReturnedBy = GetDataField(dataReader, marriageReturnedByField)
             ' An empty field skips the user lookup and leaves ReturnedBy unset.
-            If Not String.IsNullOrEmpty(sReturedBy) Then
-                nRetunedByUIN = GetUserID(sqlDestConnection, sReturedBy)
-                lResult.setReturnedBy(nRetunedByUIN, sqlDestConnection, logsList, logTemplate)
+            If Not String.IsNullOrEmpty(sReturnedBy) Then
+                nReturnedByUIN = GetUserID(sqlDestConnection, sReturnedBy)
+                lResult.setReturnedBy(nReturnedByUIN, sqlDestConnection, logsList, logTemplate)
             End If
 
-            lResult.setReturnedByTitle(GetDataField(dataReader, marriageRetunedByTitleField), logsList, logTemplate)
+            lResult.setReturnedByTitle(GetDataField(dataReader, marriageReturnedByTitleField), logsList, logTemplate)
 
             'Other
             sCurSection = "Other"
             lResult.setMaritalStatus(GetDataField(dataReader, marriageStatusField), logsList, logTemplate)
             lResult.setFiveDayWaiver(GetDataFieldAsBoolean(dataReader, marriageFiveDayWaiverField, logsList, logTemplate))
 
-            sHadCounseling = GetDataField(dataReader, marriageHadTogetherCouncelingField)
+            sHadCounseling = GetDataField(dataReader, marriageHadTogetherCounselingField)
 
             If Not String.IsNullOrEmpty(sHadCounseling) Then
 

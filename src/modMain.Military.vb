@@ -35,7 +35,7 @@ Partial Module modMain
         Dim dischargeDate As String = String.Empty
         docKeyID = 0
         Try
-            deptID = GlobalMethods.GetDepartmentID(sqlDestConnection, MILITART_DISCH_DEPT_NAME)
+            deptID = GlobalMethods.GetDepartmentID(sqlDestConnection, MILITARY_DISCH_DEPT_NAME)
 
             docValidator.setDepartmentID(deptID)
 

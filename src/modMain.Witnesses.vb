@@ -23,7 +23,7 @@ Partial Module modMain
             ' The same licenseId, which may be Nothing, is set on all three validators so the
             ' saved rows link to the same license.
             witnessOneValidator.setLicenseID(licenseId)
-            ' Witness type here, Officient for the third validator; the type is also part of the
+            ' Witness type here, Officiant for the third validator; the type is also part of the
             ' key used to find an existing record in update mode.
             witnessOneValidator.setWitnessType(MarriageWitnessesValidator.Type.Witness)
 
@@ -60,24 +60,24 @@ Partial Module modMain
                 witnessList.Add(marriageWitnessTwo)
             End If
 
-            'Get officient data
-            Dim witnessOfficientValidator As New MarriageWitnessesValidator()
-            witnessOfficientValidator.setLicenseID(licenseId)
-            witnessOfficientValidator.setWitnessType(MarriageWitnessesValidator.Type.Officient)
+            'Get officiant data
+            Dim witnessOfficiantValidator As New MarriageWitnessesValidator()
+            witnessOfficiantValidator.setLicenseID(licenseId)
+            witnessOfficiantValidator.setWitnessType(MarriageWitnessesValidator.Type.Officiant)
 
             'process witnesses
-            witnessOfficientValidator.setFullName(GlobalMethods.GetDataField(dataReader, marriageOfficientNameField), logsList, logTemplate)
-            witnessOfficientValidator.setStreet(GlobalMethods.GetDataField(dataReader, marriageOfficientAddressField), logsList, logTemplate)
-            witnessOfficientValidator.setCity(GlobalMethods.GetDataField(dataReader, marriageOfficientCityField), logsList, logTemplate)
-            witnessOfficientValidator.setState(sqlDestConnection, GlobalMethods.GetDataField(dataReader, marriageOfficientStateField), logsList, logTemplate)
-            witnessOfficientValidator.setZip(GlobalMethods.GetDataField(dataReader, marriageOfficientZipField), logsList, logTemplate)
+            witnessOfficiantValidator.setFullName(GlobalMethods.GetDataField(dataReader, marriageOfficiantNameField), logsList, logTemplate)
+            witnessOfficiantValidator.setStreet(GlobalMethods.GetDataField(dataReader, marriageOfficiantAddressField), logsList, logTemplate)
+            witnessOfficiantValidator.setCity(GlobalMethods.GetDataField(dataReader, marriageOfficiantCityField), logsList, logTemplate)
+            witnessOfficiantValidator.setState(sqlDestConnection, GlobalMethods.GetDataField(dataReader, marriageOfficiantStateField), logsList, logTemplate)
+            witnessOfficiantValidator.setZip(GlobalMethods.GetDataField(dataReader, marriageOfficiantZipField), logsList, logTemplate)
             ' Title is set only for the officiant; the witness validators never receive one.
-            witnessOfficientValidator.setTitle(GlobalMethods.GetDataField(dataReader, marriageOfficientTitleField), logsList, logTemplate)
+            witnessOfficiantValidator.setTitle(GlobalMethods.GetDataField(dataReader, marriageOfficiantTitleField), logsList, logTemplate)
 
-            Dim marriageOfficient As New MarriageWitness
-            marriageOfficient = witnessOfficientValidator.Validate()
-            If IsNothing(marriageOfficient) = False Then
-                witnessList.Add(marriageOfficient)
+            Dim marriageOfficiant As New MarriageWitness
+            marriageOfficiant = witnessOfficiantValidator.Validate()
+            If IsNothing(marriageOfficiant) = False Then
+                witnessList.Add(marriageOfficiant)
             End If
 
             'Store in DB
@@ -101,10 +101,10 @@ Partial Module modMain
                         existingmarriageWitnessTwo = GlobalMethods.UpdateExistingMarriageWitnessFields(existingmarriageWitnessTwo, marriageWitnessTwo)
                         DataController.MarriageWitness.UpdateMarriageWitness(existingmarriageWitnessTwo)
                     End If
-                    If IsNothing(marriageOfficient) = False Then
-                        Dim existingMarrageOfficient = DataController.MarriageWitness.GetMarriageWitness(licenseId, marriageOfficient.Name, marriageOfficient.Type)
-                        existingMarrageOfficient = GlobalMethods.UpdateExistingMarriageWitnessFields(existingMarrageOfficient, marriageOfficient)
-                        DataController.MarriageWitness.UpdateMarriageWitness(existingMarrageOfficient)
+                    If IsNothing(marriageOfficiant) = False Then
+                        Dim existingMarriageOfficiant = DataController.MarriageWitness.GetMarriageWitness(licenseId, marriageOfficiant.Name, marriageOfficiant.Type)
+                        existingMarriageOfficiant = GlobalMethods.UpdateExistingMarriageWitnessFields(existingMarriageOfficiant, marriageOfficiant)
+                        DataController.MarriageWitness.UpdateMarriageWitness(existingMarriageOfficiant)
                     End If
 
 

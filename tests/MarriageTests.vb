@@ -39,7 +39,7 @@ Public Class MarriageTests
         form.txtDestImages.Text = DataFolder("marriage")
         ' The county's mapping names no witness columns; this configuration does.
         WithMapping({"marriageWitness1NameField=Witness1", "marriageWitness2NameField=Witness2",
-                     "marriageOfficientNameField=Officiant", "marriageOfficientTitleField=OfficiantTitle"},
+                     "marriageOfficiantNameField=Officiant", "marriageOfficiantTitleField=OfficiantTitle"},
                     Sub() Convert(DataFolder("marriage"), database, form.chkML))
 
         Assert.Equal("Conversion complete!", form.lblStatus.Text)
