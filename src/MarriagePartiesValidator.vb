@@ -426,58 +426,58 @@ Public Class MarriagePartiesValidator
     ''' </summary>
     Public Function Validate() As ConversionStorage.Domain.MarriageParty
         If IsNothing(Me.LicenseID) Then Throw New NullReferenceException("The LicenseID cannot be null")
-        Dim mPType As New ConversionStorage.Domain.MarriageParty
-        mPType.LicenseID = Me.LicenseID
-        mPType.Type = Me.PartyType
-        mPType.FirstName = Me.FirstName
-        mPType.MiddleName = Me.MiddleName
-        mPType.LastName = Me.LastName
-        mPType.MaidenName = Me.MaidenName
-        mPType.SSN = Me.SSN
-        mPType.Street = Me.Street
-        mPType.City = Me.City
-        mPType.State = Me.State
-        mPType.Zip = Me.Zip
-        mPType.POB = Me.POB
-        mPType.DOB = Me.DOB
-        mPType.MarrigeCount = Me.MarriageCount
-        mPType.DateEnded = Me.DateEnded
-        mPType.Education = Me.Education
-        mPType.College = Me.College
-        mPType.EndReasonID = Me.EndReasonID
-        mPType.RaceID = Me.RaceID
-        mPType.ProofTypeID = Me.ProofTypeID
-        mPType.BirthPlace = Me.Birthplace
-        mPType.CourtType = Me.CourtType
-        mPType.PreviousMarriageLocation = Me.PrevMarriageLocation
-        mPType.ResidenceCounty = Me.ResidenceCounty
-        mPType.ProofDescription = Me.ProofDescription
-        mPType.BirthName = Me.BirthName
-        mPType.AltFirstName = Me.AltFirstName
-        mPType.AltMiddleName = Me.AltMiddleName
-        mPType.AltLastName = Me.AltLastName
-        mPType.HasFelonyConviction = Me.HasFelonyConviction
-        mPType.FelonyLocation = Me.FelonyLocation
-        mPType.ApproximateEndDate = Me.ApproximateEndDate
-        mPType.IsFirstMarriage = Me.isFirstMarriage
-        mPType.PreviousPartner = Me.previousPartner
-        mPType.Classification = Me.classification
-        mPType.Gender = Me.gender
-        mPType.ProofAge = Me.proofAge
-        mPType.RelatedToApplicant = Me.relatedToApplicant
-        mPType.DelinquentSupport = Me.delinquentSupport
-        mPType.DivorcedLast30 = Me.divorcedLast30
-        mPType.EmailAddress = Me.emailAddress
-        mPType.Telephone = Me.telephone
-        mPType.BirthCounty = Me.birthCounty
-        mPType.BirthCity = Me.birthCity
-        mPType.EitherMarried = Me.eitherMarried
-        mPType.OtherNotMarried = Me.otherNotMarried
-        mPType.VoluntaryContribution = Me.voluntaryContribution
-        mPType.Suffix = Me.Suffix
+        Dim party As New ConversionStorage.Domain.MarriageParty
+        party.LicenseID = Me.LicenseID
+        party.Type = Me.PartyType
+        party.FirstName = Me.FirstName
+        party.MiddleName = Me.MiddleName
+        party.LastName = Me.LastName
+        party.MaidenName = Me.MaidenName
+        party.SSN = Me.SSN
+        party.Street = Me.Street
+        party.City = Me.City
+        party.State = Me.State
+        party.Zip = Me.Zip
+        party.POB = Me.POB
+        party.DOB = Me.DOB
+        party.MarrigeCount = Me.MarriageCount
+        party.DateEnded = Me.DateEnded
+        party.Education = Me.Education
+        party.College = Me.College
+        party.EndReasonID = Me.EndReasonID
+        party.RaceID = Me.RaceID
+        party.ProofTypeID = Me.ProofTypeID
+        party.BirthPlace = Me.Birthplace
+        party.CourtType = Me.CourtType
+        party.PreviousMarriageLocation = Me.PrevMarriageLocation
+        party.ResidenceCounty = Me.ResidenceCounty
+        party.ProofDescription = Me.ProofDescription
+        party.BirthName = Me.BirthName
+        party.AltFirstName = Me.AltFirstName
+        party.AltMiddleName = Me.AltMiddleName
+        party.AltLastName = Me.AltLastName
+        party.HasFelonyConviction = Me.HasFelonyConviction
+        party.FelonyLocation = Me.FelonyLocation
+        party.ApproximateEndDate = Me.ApproximateEndDate
+        party.IsFirstMarriage = Me.isFirstMarriage
+        party.PreviousPartner = Me.previousPartner
+        party.Classification = Me.classification
+        party.Gender = Me.gender
+        party.ProofAge = Me.proofAge
+        party.RelatedToApplicant = Me.relatedToApplicant
+        party.DelinquentSupport = Me.delinquentSupport
+        party.DivorcedLast30 = Me.divorcedLast30
+        party.EmailAddress = Me.emailAddress
+        party.Telephone = Me.telephone
+        party.BirthCounty = Me.birthCounty
+        party.BirthCity = Me.birthCity
+        party.EitherMarried = Me.eitherMarried
+        party.OtherNotMarried = Me.otherNotMarried
+        party.VoluntaryContribution = Me.voluntaryContribution
+        party.Suffix = Me.Suffix
 
 
-        Return mPType
+        Return party
     End Function
 
 
