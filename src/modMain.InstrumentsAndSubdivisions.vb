@@ -25,17 +25,17 @@ Partial Module modMain
     Sub ConvertInstruments(ByVal conSrc As Object, ByVal sqlDestConnection As SqlConnection)
         Dim srcDt As New DataTable
         Dim cmd As New SqlCommand
-        Dim olecmdSrc As Object
+        Dim odbcCmdSrc As Object
         Dim adapter As Object
-        Dim olereader As OdbcDataReader
+        Dim odbcReader As OdbcDataReader
         Dim tableName As String = String.Empty
         Dim srcSQL As String
 
-        olecmdSrc = New OdbcCommand
+        odbcCmdSrc = New OdbcCommand
         adapter = New OdbcDataAdapter
 
         tableName = instrumentsTable
-        olecmdSrc.Connection = conSrc
+        odbcCmdSrc.Connection = conSrc
         cmd.Connection = sqlDestConnection
 
         ' Clearing the lists limits de-duplication to a single run of this method.
@@ -47,8 +47,8 @@ Partial Module modMain
         srcSQL = "SELECT distinct [" & instrumentCodeField & "]," & instrumentNameField & _
               " FROM " & tableName & " ORDER BY [" & instrumentCodeField & "]," & instrumentNameField
 
-        olecmdSrc.CommandText = srcSQL
-        adapter.SelectCommand = olecmdSrc
+        odbcCmdSrc.CommandText = srcSQL
+        adapter.SelectCommand = odbcCmdSrc
         ' The full result set is loaded only to get a row count for the progress display. The
         ' reader below runs the query a second time.
         adapter.Fill(srcDt)
@@ -56,24 +56,24 @@ Partial Module modMain
         Dim srcCount As Integer = srcDt.Rows.Count
         Dim status As New Status(srcCount)
 
-        olereader = olecmdSrc.executeReader
+        odbcReader = odbcCmdSrc.executeReader
 
         'Loop through Source data.
-        Do While olereader.Read = True And frmMain.CheckBoxCancel.Checked = False
+        Do While odbcReader.Read = True And frmMain.CheckBoxCancel.Checked = False
             status.incrementCount()
-            ProcessInstruments(olereader, sqlDestConnection, status)
+            ProcessInstruments(odbcReader, sqlDestConnection, status)
         Loop
 
         ' The special instruments below are still created when the loop stops because of the
         ' cancel box.
-        olereader.Close()
+        odbcReader.Close()
 
         'create special instruments
         CreateNewInstruments("DEATH CERTIFICATE - VITAL", "DEATHCERT", status)
 
         'clean up
         cmd.Dispose()
-        olecmdSrc.Dispose()
+        odbcCmdSrc.Dispose()
     End Sub
     Private Sub ProcessInstruments(ByVal dataReader As Object, ByVal sqlDestConnection As SqlConnection, ByVal status As Status)
         Dim instrumentCode As String
