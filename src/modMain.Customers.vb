@@ -126,13 +126,10 @@ Partial Module modMain
     End Sub
 
     Public Function InsertCustomer(ByVal sqlConnection As SqlConnection, ByVal customer As Customer) As Integer
-        Dim insRecordID As Integer
-
         Try
             Customers.StoreCustomer(customer)
             ' Returns 0 on failure, since errors are logged and swallowed here.
-            insRecordID = GetNewRecordID(sqlConnection, "Customers")
-            Return insRecordID
+            Return GetNewRecordID(sqlConnection, "Customers")
 
         Catch ex As Exception
             WriteConversionLog(0, String.Empty, String.Empty, String.Empty, ex.Message, If(ex.InnerException IsNot Nothing, ex.InnerException.ToString, String.Empty), "Exception occurred writing customer record", GlobalMethods.ConversionSections.Customers.ToString, GlobalMethods.EventType.Exception.ToString)
@@ -148,16 +145,16 @@ Partial Module modMain
     Public Sub ConvertBirthAndDeaths(ByVal conSrc As Object, ByVal sqlDestConnection As SqlConnection)
 
         'Source variables
-        Dim srcDB As New DataTable
+        Dim srcTable As New DataTable
         Dim sqlCmd As New SqlCommand
         Dim odbcCmd As Object
         Dim odbcCountCmd As Object
-        Dim sqlDA As Object
+        Dim odbcAdapter As Object
 
         Dim srcReader As OdbcDataReader
         Dim tableName As String = String.Empty
         Dim sql As String
-        Dim srcDriveLetter As String
+        Dim imageFolder As String
         Dim newResPath As String
         Dim logs As New List(Of ConversionLog)
         Dim CopyOrMove As GlobalMethods.CopyOrMoveImage
@@ -166,7 +163,7 @@ Partial Module modMain
 
         odbcCmd = New OdbcCommand
         odbcCountCmd = New OdbcCommand
-        sqlDA = New OdbcDataAdapter
+        odbcAdapter = New OdbcDataAdapter
 
         tableName = birthDeathTable
 
@@ -176,10 +173,10 @@ Partial Module modMain
         sqlCmd.Connection = sqlDestConnection
 
         ' Appending "" turns Nothing into an empty string.
-        srcDriveLetter = frmMain.txtDestImages.Text & ""
+        imageFolder = frmMain.txtDestImages.Text & ""
 
         ' Adds a trailing backslash unless the path is empty, e.g. "D:\Img" becomes "D:\Img\".
-        srcDriveLetter = If(String.IsNullOrEmpty(srcDriveLetter) OrElse srcDriveLetter.EndsWith("\"), srcDriveLetter, srcDriveLetter & "\")
+        imageFolder = If(String.IsNullOrEmpty(imageFolder) OrElse imageFolder.EndsWith("\"), imageFolder, imageFolder & "\")
 
         If frmMain.radMove.Checked Then
             CopyOrMove = GlobalMethods.CopyOrMoveImage.Move
@@ -199,7 +196,7 @@ Partial Module modMain
         sql = "SELECT * FROM " & tableName
         odbcCmd.CommandText = sql
 
-        ' Either a cheap COUNT(*) or a full table load. In the second case srcDB is used only for
+        ' Either a cheap COUNT(*) or a full table load. In the second case srcTable is used only for
         ' its row count, and the rows are read again through the reader below.
         If ApplicationDeployment.IsNetworkDeployed Or Not frmMain.chkDataTable.Checked Then
             sql = "SELECT COUNT(*) FROM " & tableName
@@ -207,11 +204,11 @@ Partial Module modMain
             ' Val of an empty result is 0.
             RecordCount = Val(odbcCountCmd.ExecuteScalar & "")
         Else
-            sqlDA.SelectCommand = odbcCmd
+            odbcAdapter.SelectCommand = odbcCmd
             ' 0 means the fill never times out.
-            sqlDA.SelectCommand.CommandTimeout = 0
-            sqlDA.Fill(srcDB)
-            RecordCount = srcDB.Rows.Count
+            odbcAdapter.SelectCommand.CommandTimeout = 0
+            odbcAdapter.Fill(srcTable)
+            RecordCount = srcTable.Rows.Count
         End If
         ' RecordCount only sizes the progress display.
         status = New Status(RecordCount)
@@ -221,8 +218,8 @@ Partial Module modMain
         ' after cancel is ticked.
         While srcReader.Read And Not frmMain.CheckBoxCancel.Checked
             status.incrementCount()
-            ' Source images are looked up under the drive prefix plus birthSourceImageFolder.
-            ProcessBirthDeath(srcReader, sqlDestConnection, sqlCmd, status, logs, srcDriveLetter & birthSourceImageFolder, newResPath, CopyOrMove)
+            ' Source images are looked up under the image folder plus birthSourceImageFolder.
+            ProcessBirthDeath(srcReader, sqlDestConnection, sqlCmd, status, logs, imageFolder & birthSourceImageFolder, newResPath, CopyOrMove)
         End While
 
         srcReader.Close()
