@@ -50,12 +50,12 @@ Partial Module modMain
         Dim bmpTemp As Bitmap
         Dim sRelFilepath As String
         Dim iTmpPg As Integer
-        Dim img2 As BrilaLio.ImagesValidator
-        Dim img1 As ConversionStorage.Domain.Image
+        Dim pageImageValidator As BrilaLio.ImagesValidator
+        Dim pageImage As ConversionStorage.Domain.Image
         Dim sPgFileName As String
         Dim sSingleRelFilepath As String
-        Dim img11 As BrilaLio.ImagesValidator
-        Dim img22 As ConversionStorage.Domain.Image
+        Dim singleImageValidator As BrilaLio.ImagesValidator
+        Dim singleImage As ConversionStorage.Domain.Image
         Dim sSinglePgFileName As String
 
         If iAddSlash <> 0 Then srcImagesRoot = srcImagesRoot & "\"
@@ -116,33 +116,33 @@ Partial Module modMain
                         ' Four-digit padding gives "Book2-0003.tif". Numbers above 9999 just grow
                         ' wider.
                         sPgFileName = sRelFilepath & "-" & iTmpPg.ToString.PadLeft(4, "0") & ".tif"
-                        img2 = New BrilaLio.ImagesValidator
-                        img2.setDocID(iDocID)
-                        img2.setPageNumber(iTmpPg)
-                        img2.setFileName(sPgFileName)
-                        img2.setRelativePath(ImportPgName)
-                        img1 = New ConversionStorage.Domain.Image
+                        pageImageValidator = New BrilaLio.ImagesValidator
+                        pageImageValidator.setDocID(iDocID)
+                        pageImageValidator.setPageNumber(iTmpPg)
+                        pageImageValidator.setFileName(sPgFileName)
+                        pageImageValidator.setRelativePath(ImportPgName)
+                        pageImage = New ConversionStorage.Domain.Image
 
-                        img1 = img2.Validate()
+                        pageImage = pageImageValidator.Validate()
                         ' Split page files are always moved, whatever copy or move option is
                         ' chosen. Missing pages are skipped.
-                        If File.Exists(sSourceFolder & sPgFileName) Then SetAndMoveImages(img1, sSourceFolder & sPgFileName, imagesPath & ImportPgName, sqlConnection, GlobalMethods.CopyOrMoveImage.Move)
+                        If File.Exists(sSourceFolder & sPgFileName) Then SetAndMoveImages(pageImage, sSourceFolder & sPgFileName, imagesPath & ImportPgName, sqlConnection, GlobalMethods.CopyOrMoveImage.Move)
                     Next
                 Else
                     sSingleRelFilepath = srcFolder.Substring(srcFolder.IndexOf("\") + 1, srcFolder.Length - (srcFolder.IndexOf("\") + 1))
                     sSinglePgFileName = sSingleRelFilepath & "-" & iPageCount.ToString.PadLeft(4, "0") & ".tif"
-                    img11 = New BrilaLio.ImagesValidator
-                    img11.setDocID(iDocID)
-                    img11.setPageNumber(iPageCount)
-                    img11.setFileName(sSinglePgFileName)
-                    img11.setRelativePath(ImportPgName)
-                    img22 = New ConversionStorage.Domain.Image
+                    singleImageValidator = New BrilaLio.ImagesValidator
+                    singleImageValidator.setDocID(iDocID)
+                    singleImageValidator.setPageNumber(iPageCount)
+                    singleImageValidator.setFileName(sSinglePgFileName)
+                    singleImageValidator.setRelativePath(ImportPgName)
+                    singleImage = New ConversionStorage.Domain.Image
 
-                    img22 = img11.Validate()
+                    singleImage = singleImageValidator.Validate()
 
                     ' A single-frame file keeps its original name on disk and follows the chosen
                     ' copy or move option.
-                    SetAndMoveImages(img22, sSourceFolder & imgFN, imagesPath & ImportPgName, sqlConnection, copyOrMoveImages)
+                    SetAndMoveImages(singleImage, sSourceFolder & imgFN, imagesPath & ImportPgName, sqlConnection, copyOrMoveImages)
 
                 End If
 
