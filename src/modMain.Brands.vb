@@ -336,9 +336,8 @@ Partial Module modMain
 					newCustomFieldValue1.FieldID = customFieldID
 					newCustomFieldValue1.DocID = docID
 					newCustomFieldValue1.FieldValue = currentValue1
-					Dim tempCustomFieldValue1 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue1
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue1)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue1)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
@@ -354,9 +353,8 @@ Partial Module modMain
 					newCustomFieldValue2.FieldID = customFieldID
 					newCustomFieldValue2.DocID = docID
 					newCustomFieldValue2.FieldValue = currentValue2
-					Dim tempCustomFieldValue2 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue2
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue2)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue2)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
@@ -371,9 +369,8 @@ Partial Module modMain
 					newCustomFieldValue3.FieldID = customFieldID
 					newCustomFieldValue3.DocID = docID
 					newCustomFieldValue3.FieldValue = currentValue3
-					Dim tempCustomFieldValue3 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue3
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue3)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue3)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
@@ -388,9 +385,8 @@ Partial Module modMain
 					newCustomFieldValue4.FieldID = customFieldID
 					newCustomFieldValue4.DocID = docID
 					newCustomFieldValue4.FieldValue = currentValue4
-					Dim tempCustomFieldValue4 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue4
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue4)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue4)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
@@ -404,9 +400,8 @@ Partial Module modMain
 					newCustomFieldValue5.FieldID = customFieldID
 					newCustomFieldValue5.DocID = docID
 					newCustomFieldValue5.FieldValue = currentValue5
-					Dim tempCustomFieldValue5 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue5
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue5)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue5)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
@@ -421,9 +416,8 @@ Partial Module modMain
 					newCustomFieldValue6.FieldID = customFieldID
 					newCustomFieldValue6.DocID = docID
 					newCustomFieldValue6.FieldValue = currentValue6
-					Dim tempCustomFieldValue6 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue6
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue6)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue6)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
@@ -436,9 +430,8 @@ Partial Module modMain
 					newCustomFieldValue7.FieldID = customFieldID
 					newCustomFieldValue7.DocID = docID
 					newCustomFieldValue7.FieldValue = currentValue7
-					Dim tempCustomFieldValue7 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue7
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue7)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue7)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
@@ -459,9 +452,8 @@ Partial Module modMain
 					' FieldValue receives the converted DateTime rather than the raw text, so
 					' every stored file date takes the same form whatever the legacy spelling was.
 					newCustomFieldValue8.FieldValue = If(IsDate(currentValue8), CStr(currentDate), currentValue8)
-					Dim tempCustomFieldValue8 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue8
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue8)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue8)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
@@ -477,9 +469,8 @@ Partial Module modMain
 					newCustomFieldValue9.FieldID = customFieldID
 					newCustomFieldValue9.DocID = docID
 					newCustomFieldValue9.FieldValue = If(IsDate(currentValue9), CStr(currentDate2), currentValue9)
-					Dim tempCustomFieldValue9 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue9
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue9)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue9)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
@@ -494,9 +485,8 @@ Partial Module modMain
 					newCustomFieldValue10.FieldID = customFieldID
 					newCustomFieldValue10.DocID = docID
 					newCustomFieldValue10.FieldValue = currentValue10
-					Dim tempCustomFieldValue10 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue10
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue10)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue10)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
@@ -509,9 +499,8 @@ Partial Module modMain
 					newCustomFieldValue11.FieldID = customFieldID
 					newCustomFieldValue11.DocID = docID
 					newCustomFieldValue11.FieldValue = currentValue11
-					Dim tempCustomFieldValue11 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue11
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue11)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue11)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
@@ -526,9 +515,8 @@ Partial Module modMain
 					newCustomFieldValue12.FieldID = customFieldID
 					newCustomFieldValue12.DocID = docID
 					newCustomFieldValue12.FieldValue = currentValue12
-					Dim tempCustomFieldValue12 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue12
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue12)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue12)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
@@ -541,9 +529,8 @@ Partial Module modMain
 					newCustomFieldValue13.FieldID = customFieldID
 					newCustomFieldValue13.DocID = docID
 					newCustomFieldValue13.FieldValue = currentValue13
-					Dim tempCustomFieldValue13 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue13
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue13)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue13)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
@@ -556,9 +543,8 @@ Partial Module modMain
 					newCustomFieldValue14.FieldID = customFieldID
 					newCustomFieldValue14.DocID = docID
 					newCustomFieldValue14.FieldValue = currentValue14
-					Dim tempCustomFieldValue14 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue14
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue14)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue14)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
@@ -573,9 +559,8 @@ Partial Module modMain
 					newCustomFieldValue15.FieldID = customFieldID
 					newCustomFieldValue15.DocID = docID
 					newCustomFieldValue15.FieldValue = currentValue15
-					Dim tempCustomFieldValue15 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue15
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue15)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue15)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
@@ -588,9 +573,8 @@ Partial Module modMain
 					newCustomFieldValue16.FieldID = customFieldID
 					newCustomFieldValue16.DocID = docID
 					newCustomFieldValue16.FieldValue = currentValue16
-					Dim tempCustomFieldValue16 As ConversionStorage.Domain.CustomFieldValue = newCustomFieldValue16
 #Disable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
-					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(tempCustomFieldValue16)
+					ConversionStorage.DataController.CustomFieldValue.StoreCustomFieldValue(newCustomFieldValue16)
 #Enable Warning BC42025 ' Access of shared member, constant member, enum member or nested type through an instance
 				End If
 			End If
