@@ -225,28 +225,28 @@ Partial Module modMain
             Dim hasVolume As Boolean = True
             fieldId = "BookVolPage"
 
-            Dim book_None As String = GlobalMethods.GetDataField(dataReader, docBookField)
-            Dim page_None As String = GlobalMethods.GetDataField(dataReader, docPageField)
-            Dim volume_None As String = GlobalMethods.GetDataField(dataReader, docVolField)
+            Dim book As String = GlobalMethods.GetDataField(dataReader, docBookField)
+            Dim page As String = GlobalMethods.GetDataField(dataReader, docPageField)
+            Dim volume As String = GlobalMethods.GetDataField(dataReader, docVolField)
 
-            If Not String.IsNullOrEmpty(volume_None) Or Not String.IsNullOrEmpty(volume_None) Or Not String.IsNullOrEmpty(page_None) Then
+            If Not String.IsNullOrEmpty(volume) Or Not String.IsNullOrEmpty(volume) Or Not String.IsNullOrEmpty(page) Then
                 ' If any of the three values starts with zero, leading zeros are stripped from all
                 ' three, e.g. "0012" becomes "12". A value of only zeros becomes empty.
-                If book_None.StartsWith("0") Or volume_None.StartsWith("0") Or page_None.StartsWith("0") Then
-                    book_None = book_None.TrimStart("0")
-                    volume_None = volume_None.TrimStart("0")
-                    page_None = page_None.TrimStart("0")
+                If book.StartsWith("0") Or volume.StartsWith("0") Or page.StartsWith("0") Then
+                    book = book.TrimStart("0")
+                    volume = volume.TrimStart("0")
+                    page = page.TrimStart("0")
                 End If
 
                 If hasVolume Then
-                    If Not String.IsNullOrEmpty(volume_None) Or Not String.IsNullOrEmpty(page_None) Then
-                        docValidator.setVolume(volume_None, logsList, conversionLog)
-                        docValidator.setBook(book_None, logsList, conversionLog)
-                        docValidator.setPage(page_None, logsList, conversionLog)
+                    If Not String.IsNullOrEmpty(volume) Or Not String.IsNullOrEmpty(page) Then
+                        docValidator.setVolume(volume, logsList, conversionLog)
+                        docValidator.setBook(book, logsList, conversionLog)
+                        docValidator.setPage(page, logsList, conversionLog)
                     End If
                 Else
-                    docValidator.setBook(book_None, logsList, conversionLog)
-                    docValidator.setPage(page_None, logsList, conversionLog)
+                    docValidator.setBook(book, logsList, conversionLog)
+                    docValidator.setPage(page, logsList, conversionLog)
                 End If
             End If
             fieldId = "Notes"
@@ -285,9 +285,9 @@ Partial Module modMain
                 docID = GlobalMethods.GetDocID(sqlDestConnection, DocNumber, departmentId)
                 If docID > 0 Then
                     Dim docInstrumentID = GlobalMethods.GetDocInstrumentID(sqlDestConnection, docID)
-                    Dim docTable As Document = Documents.GetDocument(DocNumber, departmentId)
-                    docTable = GlobalMethods.UpdateExistingDocFields(docTable, docValidation)
-                    Documents.UpdateDocument(docTable)
+                    Dim existingDoc As Document = Documents.GetDocument(DocNumber, departmentId)
+                    existingDoc = GlobalMethods.UpdateExistingDocFields(existingDoc, docValidation)
+                    Documents.UpdateDocument(existingDoc)
 
 
                     Dim docInstrumentValidation = docValidator.ValidateDocInstrument(docID)
@@ -304,8 +304,8 @@ Partial Module modMain
                     ' Receipt items and transactions are updated against the existing document's
                     ' ReceiptID only when something was paid.
                     If totalPaid > 0 Then
-                        GlobalMethods.UpdateConvertedReceiptItems(sqlDestConnection, docID, docTable.ReceiptID, docInstrumentValidation.InstrumentId, totalPaid)
-                        GlobalMethods.UpdateConvertedTransactions(sqlDestConnection, docID, docTable.ReceiptID, totalPaid)
+                        GlobalMethods.UpdateConvertedReceiptItems(sqlDestConnection, docID, existingDoc.ReceiptID, docInstrumentValidation.InstrumentId, totalPaid)
+                        GlobalMethods.UpdateConvertedTransactions(sqlDestConnection, docID, existingDoc.ReceiptID, totalPaid)
                     End If
                 Else
                     GlobalMethods.WriteConversionLog(0, conversionLog.DocNumber, docDescription, docInstCode, "Unable to find existing docId", "No DocID found", "Unable to find document docId to do update", GlobalMethods.ConversionSections.Documents.ToString, GlobalMethods.EventType.Invalid_Entry.ToString)
@@ -383,36 +383,36 @@ Partial Module modMain
                 mLicValidator.setMailToZip(GlobalMethods.GetDataField(dataReader, returnZipField), logsList, conversionLog)
                 mLicValidator.setReturnedDate(GlobalMethods.GetDataFieldAsDate(dataReader, returnDateField, logsList, conversionLog), logsList, conversionLog)
 
-                Dim mLic0 As New ConversionStorage.Domain.MarriageLicense
-                mLic0 = mLicValidator.Validate()
-                ConversionStorage.DataController.MarriageLicense.StoreLicense(mLic0)
+                Dim license As New ConversionStorage.Domain.MarriageLicense
+                license = mLicValidator.Validate()
+                ConversionStorage.DataController.MarriageLicense.StoreLicense(license)
 
                 ' Read straight after storing the licence. Both parties below are linked to this
                 ' id.
                 Dim licID As Integer = GlobalMethods.GetNewRecordID(sqlDestConnection, "MarriageLicenses")
 
-                Dim mPartiesValidator As New MarriagePartiesValidator
-                mPartiesValidator.setLicenseID(licID)
+                Dim groomValidator As New MarriagePartiesValidator
+                groomValidator.setLicenseID(licID)
                 ' Grantee fields supply the groom, and grantor fields supply the bride.
-                mPartiesValidator.setType(MarriagePartiesValidator.Type.Groom)
-                mPartiesValidator.setFirstName(GlobalMethods.GetDataField(dataReader, sGranteeFirstNameField), logsList, conversionLog)
-                mPartiesValidator.setMiddleName(GlobalMethods.GetDataField(dataReader, sGranteeMiddleNameField), logsList, conversionLog)
-                mPartiesValidator.setLastName(GlobalMethods.GetDataField(dataReader, sGranteeLastNameField), logsList, conversionLog)
+                groomValidator.setType(MarriagePartiesValidator.Type.Groom)
+                groomValidator.setFirstName(GlobalMethods.GetDataField(dataReader, sGranteeFirstNameField), logsList, conversionLog)
+                groomValidator.setMiddleName(GlobalMethods.GetDataField(dataReader, sGranteeMiddleNameField), logsList, conversionLog)
+                groomValidator.setLastName(GlobalMethods.GetDataField(dataReader, sGranteeLastNameField), logsList, conversionLog)
 
                 Dim groom As New ConversionStorage.Domain.MarriageParty
-                groom = mPartiesValidator.Validate()
+                groom = groomValidator.Validate()
                 ConversionStorage.DataController.MarriageParty.StoreMarriageParty(groom)
 
-                Dim mParties1Validator As New MarriagePartiesValidator
-                mParties1Validator.setLicenseID(licID)
-                mParties1Validator.setType(MarriagePartiesValidator.Type.Bride)
+                Dim brideValidator As New MarriagePartiesValidator
+                brideValidator.setLicenseID(licID)
+                brideValidator.setType(MarriagePartiesValidator.Type.Bride)
 
-                mParties1Validator.setFirstName(GlobalMethods.GetDataField(dataReader, sGrantorFirstNameField), logsList, conversionLog)
-                mParties1Validator.setMiddleName(GlobalMethods.GetDataField(dataReader, sGrantorMiddleNameField), logsList, conversionLog)
-                mParties1Validator.setLastName(GlobalMethods.GetDataField(dataReader, sGrantorLastNameField), logsList, conversionLog)
+                brideValidator.setFirstName(GlobalMethods.GetDataField(dataReader, sGrantorFirstNameField), logsList, conversionLog)
+                brideValidator.setMiddleName(GlobalMethods.GetDataField(dataReader, sGrantorMiddleNameField), logsList, conversionLog)
+                brideValidator.setLastName(GlobalMethods.GetDataField(dataReader, sGrantorLastNameField), logsList, conversionLog)
 
                 Dim bride As New ConversionStorage.Domain.MarriageParty
-                bride = mParties1Validator.Validate()
+                bride = brideValidator.Validate()
                 ConversionStorage.DataController.MarriageParty.StoreMarriageParty(bride)
 
             End If
