@@ -32,7 +32,7 @@ Partial Module modMain
         Dim dataAdapter, SrcPartyCmd As Object
         Dim cmd As New SqlClient.SqlCommand
         Dim dataTable As New DataTable
-        Dim partyIDCmd As Object
+        Dim partyCountCmd As Object
         Dim rstParty As OdbcDataReader
         Dim logsList As List(Of ConversionLog)
         Dim SQLquery As String = String.Empty
@@ -43,10 +43,10 @@ Partial Module modMain
         logsList = New List(Of ConversionLog)
         tableName = partiesTable
         SrcPartyCmd = New Odbc.OdbcCommand
-        partyIDCmd = New Odbc.OdbcCommand
+        partyCountCmd = New Odbc.OdbcCommand
         dataAdapter = New Odbc.OdbcDataAdapter
         SrcPartyCmd.Connection = conSrc
-        partyIDCmd.Connection = conSrc
+        partyCountCmd.Connection = conSrc
         cmd.Connection = sqlDestConnection
         SQLquery = "SELECT * FROM " & tableName
         SrcPartyCmd.CommandText = SQLquery
@@ -56,10 +56,10 @@ Partial Module modMain
         ' Rows.Count.
         If System.Deployment.Application.ApplicationDeployment.IsNetworkDeployed Or frmMain.chkDataTable.Checked = False Then
             SQLquery = "SELECT COUNT(*) FROM " & tableName
-            partyIDCmd.CommandText = SQLquery
+            partyCountCmd.CommandText = SQLquery
             ' Appending "" turns a null scalar into a string, and Val gives 0 for anything
             ' non-numeric, so a failed count shows as zero records instead of throwing.
-            numRecords = Val(partyIDCmd.ExecuteScalar & "")
+            numRecords = Val(partyCountCmd.ExecuteScalar & "")
         Else
             dataAdapter.SelectCommand = SrcPartyCmd
             dataAdapter.SelectCommand.CommandTimeout = 0
@@ -261,7 +261,7 @@ Partial Module modMain
     ''' cancel-between-rows behave the same.
     ''' </summary>
     Public Sub ConvertLegals(ByVal conSrc As Object, ByVal sqlDestConnection As SqlClient.SqlConnection)
-        Dim dataAdapter, srcLegalsCmd, legalsIDCmd As Object
+        Dim dataAdapter, srcLegalsCmd, legalsCountCmd As Object
         Dim cmd As New SqlClient.SqlCommand
         Dim dataTable As New DataTable
         Dim rstLegals As OdbcDataReader
@@ -271,11 +271,11 @@ Partial Module modMain
         Dim numRecords As Integer = 0
 
         srcLegalsCmd = New Odbc.OdbcCommand
-        legalsIDCmd = New Odbc.OdbcCommand
+        legalsCountCmd = New Odbc.OdbcCommand
         dataAdapter = New Odbc.OdbcDataAdapter
         tableName = legalsTable
         srcLegalsCmd.Connection = conSrc
-        legalsIDCmd.Connection = conSrc
+        legalsCountCmd.Connection = conSrc
         cmd.Connection = sqlDestConnection
 
         SQLquery = "SELECT * FROM " & tableName
@@ -283,8 +283,8 @@ Partial Module modMain
 
         If System.Deployment.Application.ApplicationDeployment.IsNetworkDeployed Or frmMain.chkDataTable.Checked = False Then
             SQLquery = "SELECT COUNT(*) FROM " & tableName
-            legalsIDCmd.CommandText = SQLquery
-            numRecords = Val(legalsIDCmd.ExecuteScalar & "")
+            legalsCountCmd.CommandText = SQLquery
+            numRecords = Val(legalsCountCmd.ExecuteScalar & "")
         Else
             dataAdapter.SelectCommand = srcLegalsCmd
             dataAdapter.SelectCommand.CommandTimeout = 0
