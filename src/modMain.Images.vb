@@ -20,9 +20,9 @@ Partial Module modMain
         Dim imagesControlTable As String = String.Empty
         Dim deptList = frmMain.cboDeptImageList.Text
         Dim sSQL As String
-        Dim errStatus As Status
-        Dim iPages, iImageCounterDocNums As Integer
-        Dim conversionLog As New List(Of ConversionLog)
+        Dim status As Status
+        Dim recordCount, iImageCounterDocNums As Integer
+        Dim conversionLogs As New List(Of ConversionLog)
 
         iImageCounterDocNums = 0
 
@@ -80,7 +80,7 @@ Partial Module modMain
             cmdCounter.CommandText = sSQL
 
             ' Val turns a null or non-numeric count into 0.
-            iPages = Val(cmdCounter.ExecuteScalar & "")
+            recordCount = Val(cmdCounter.ExecuteScalar & "")
 
         Else
 
@@ -89,18 +89,18 @@ Partial Module modMain
             adapterSrc.SelectCommand.CommandTimeout = 0
 
             adapterSrc.Fill(dtDataTable)
-            iPages = dtDataTable.Rows.Count
+            recordCount = dtDataTable.Rows.Count
 
         End If
 
-        errStatus = New Status(iPages)
+        status = New Status(recordCount)
         Dim dr As OdbcDataReader = cmdSrc.executeReader
 
         'read image control table
         While dr.Read = True And frmMain.CheckBoxCancel.Checked = False
 
-            errStatus.incrementCount() ' there should be a record here
-            errStatus.UpdateStatus("Converting Images for Doc " & GetDataField(dr, sImageDocumentNumField), False)
+            status.incrementCount() ' there should be a record here
+            status.UpdateStatus("Converting Images for Doc " & GetDataField(dr, sImageDocumentNumField), False)
 
             Dim sImageFileName As String = GetDataField(dr, sImageFileNameField)
             Dim sDocNum As String = GetDataField(dr, sImageDocumentNumField)
@@ -108,7 +108,7 @@ Partial Module modMain
 
             ProcessImages(iDocID, sDocNum, dr, sImageFileName,
                           sqlDestConnection, sqlWorkCmd, docImageFolder + realPropertySourceImageFolder,
-                          destinationPath, copyMoveType, conversionLog)
+                          destinationPath, copyMoveType, conversionLogs)
 
         End While
 
@@ -139,11 +139,11 @@ Partial Module modMain
         Try
             sImageFullPath = String.Empty
             Dim propertyType As String = ""
-            Dim ssDocVolume As String
+            Dim sDocVolume As String
             Dim sDocPage As String
             'setup the book and volume information
 
-            ssDocVolume = GetDataField(dataReader, docVolField)
+            sDocVolume = GetDataField(dataReader, docVolField)
             sDocPage = GetDataField(dataReader, docPageField)
 
             ' Rows whose document number did not give a positive ID are skipped with no log entry.
@@ -229,16 +229,16 @@ Partial Module modMain
                     ' Volume and page are padded to four digits to build the folder and file name.
                     ' For example, volume "12" and page "345" give folder "0012\" and file
                     ' "00120345_0001.tif".
-                    ssDocVolume = ssDocVolume.PadLeft(4, "0"c)
+                    sDocVolume = sDocVolume.PadLeft(4, "0"c)
                     sDocPage = sDocPage.PadLeft(4, "0"c)
 
-                    sImageFullPath = srcPath + "\" + ssDocVolume + "\"
-                    sImageFile = ssDocVolume + sDocPage + "_0001.tif"
+                    sImageFullPath = srcPath + "\" + sDocVolume + "\"
+                    sImageFile = sDocVolume + sDocPage + "_0001.tif"
 
                     If File.Exists(sImageFullPath + sImageFile) Then
                         'JIRA THEM-333
                         'Add the code to multiple pages
-                        frmMain.WriteLogEntry("No Image File Name (ImageKey) for Doc#: " & sDocNum & " Linking by Vol/Page Book/Vol/Page: " & propertyType & "/" & ssDocVolume & "/" & sDocPage)
+                        frmMain.WriteLogEntry("No Image File Name (ImageKey) for Doc#: " & sDocNum & " Linking by Vol/Page Book/Vol/Page: " & propertyType & "/" & sDocVolume & "/" & sDocPage)
 
                         If String.IsNullOrEmpty(numPages) Then
                             frmMain.WriteLogEntry("    Num Pages has no value: " + numPages)
@@ -266,7 +266,7 @@ Partial Module modMain
                                         For i = intNumPage + 1 To intNumPage + intPages - 1 'only get images for pages after the first page.
                                             strCurrentPage = i.ToString
                                             strCurrentPage = strCurrentPage.PadLeft(4, "0"c)
-                                            sImageFile += "!" + ssDocVolume + strCurrentPage + "_0001.tif" 'variable is filled with full image path and file name
+                                            sImageFile += "!" + sDocVolume + strCurrentPage + "_0001.tif" 'variable is filled with full image path and file name
                                         Next
                                     Catch ex As Exception
                                         frmMain.WriteLogEntry("    Page not Numeric Page: " + sDocPage)
@@ -349,7 +349,7 @@ Partial Module modMain
                         If Deployment.Application.ApplicationDeployment.IsNetworkDeployed Then
                             If bIsTaxDocument Then
                                 'JIRA THEM-333 add the images for tax image
-                                frmMain.WriteLogEntry("No Image File Name (ImageKey) for Doc#: " & sDocNum & " Linking by Vol/Page Book/Vol/Page: " & propertyType & "/" & ssDocVolume & "/" & sDocPage)
+                                frmMain.WriteLogEntry("No Image File Name (ImageKey) for Doc#: " & sDocNum & " Linking by Vol/Page Book/Vol/Page: " & propertyType & "/" & sDocVolume & "/" & sDocPage)
                             Else
                                 Call logsList.Add(ConversionLogWriter.CreateLogEntry(log, "Missing image File", Nothing, sImageFullPath,
                                     sImageFile, GlobalMethods.EventType.File_Not_Found))
