@@ -37,10 +37,8 @@ Partial Module modMain
         Dim docID As Integer = 0
         Dim docNum As String = String.Empty
 
-        Dim conversionLogEntity As ConversionLog = New ConversionLog()
-        conversionLogEntity.ConversionSection = GlobalMethods.ConversionSections.Marriage.ToString()
-
-        Dim conversionLog = conversionLogEntity
+        Dim conversionLog As ConversionLog = New ConversionLog()
+        conversionLog.ConversionSection = GlobalMethods.ConversionSections.Marriage.ToString()
 
         Try
 
@@ -106,10 +104,7 @@ Partial Module modMain
 
             ' The new ID is read only after the store, so this call has to stay after
             ' StoreMarriageParties.
-            Dim newMarriagePartyID = GetNewRecordID(sqlDestConnection, "MarriageParties")
-
-
-            ProcessMarriageParties = newMarriagePartyID
+            ProcessMarriageParties = GetNewRecordID(sqlDestConnection, "MarriageParties")
 
         Catch ex As Exception
 
@@ -155,10 +150,8 @@ Partial Module modMain
         Dim docID As Integer = 0
         Dim docNum As String = String.Empty
 
-        Dim conversionLogEntity As ConversionLog = New ConversionLog()
-        conversionLogEntity.ConversionSection = GlobalMethods.ConversionSections.Marriage.ToString()
-
-        Dim conversionLog = conversionLogEntity
+        Dim conversionLog As ConversionLog = New ConversionLog()
+        conversionLog.ConversionSection = GlobalMethods.ConversionSections.Marriage.ToString()
 
         Dim mpParentsList As New List(Of MarriagePartyParent)
 
@@ -230,8 +223,7 @@ Partial Module modMain
               .Type = (GlobalMethods.EventType.Exception).ToString
               }
 
-            ' VB names are case-insensitive, so LogsList is the logsList parameter.
-            LogsList.Add(conversionLog)
+            logsList.Add(conversionLog)
 
         End Try
 
@@ -306,9 +298,9 @@ Partial Module modMain
         ' again below through a reader on the same command.
         adapter.Fill(srcDataTable)
 
-        Dim rowsAffected As Integer = srcDataTable.Rows.Count()
+        Dim rowCount As Integer = srcDataTable.Rows.Count()
 
-        Dim status = New Status(rowsAffected)
+        Dim status = New Status(rowCount)
         ' This test must match the one above, because srcCommand is an OleDb or Odbc command and
         ' its reader is taken as that provider's type.
         If frmMain.radDb.Checked Then
