@@ -33,8 +33,8 @@ Partial Module modMain
         ' update mode.
         Dim departmentID As Integer = GlobalMethods.GetDepartmentID(sqlDestConnection, "MARRIAGE")
 
-        ' Used for temporary holding of license ID
-        Dim tmpID As String = String.Empty
+        ' Used for temporary holding of license number
+        Dim licenseNumber As String = String.Empty
 
         Dim errorField As String = ""
 
@@ -77,7 +77,7 @@ Partial Module modMain
 
             status.UpdateStatus("Converting Marriage License " & tempLicenseNum, False)
 
-            tmpID = tempLicenseNum
+            licenseNumber = tempLicenseNum
 
             ' errorField names the step now running. The catch block puts it in the exception log,
             ' so set it before each new step.
@@ -216,10 +216,10 @@ Partial Module modMain
             ' execute the doc insert or update and any associated functions ---------------------------------------
             If updateMode = "Update Records" Then  ' UPDATE******************
                 errorField = "Updating Doc"
-                status.UpdateStatus("Updating existing doc " & tmpID, False)
+                status.UpdateStatus("Updating existing doc " & licenseNumber, False)
 
                 'get document
-                DocID = GlobalMethods.GetDocID(sqlDestConnection, tmpID, departmentID)
+                DocID = GlobalMethods.GetDocID(sqlDestConnection, licenseNumber, departmentID)
 
                 ' If no document matches this number in the marriage department, nothing is
                 ' updated here and DocID remains 0 for the later steps.
@@ -230,7 +230,7 @@ Partial Module modMain
                     docInstrumentID = GlobalMethods.GetDocInstrumentID(sqlDestConnection, DocID)
 
                     ' The existing document is read by number and department, not by DocID.
-                    existingDoc = ConversionStorage.DataController.Documents.GetDocument(tmpID, departmentID)
+                    existingDoc = ConversionStorage.DataController.Documents.GetDocument(licenseNumber, departmentID)
 
                     ' populate doc fields/subfields
                     existingDoc = GlobalMethods.UpdateExistingDocFields(existingDoc, currentDoc)
@@ -366,7 +366,7 @@ Partial Module modMain
             End If
 
             ' Images are processed with the DocID from above, which may be 0.
-            Call ProcessImages(DocID, tmpID, dataReader, sImageFile1, sqlDestConnection, cmdDest, srcPath, destPath, copyMoveType, logsList)
+            Call ProcessImages(DocID, licenseNumber, dataReader, sImageFile1, sqlDestConnection, cmdDest, srcPath, destPath, copyMoveType, logsList)
 
 
             errorField = "Processing Parties"
@@ -384,7 +384,7 @@ Partial Module modMain
         Catch ex As Exception
             ' An exception here skips every remaining step, such as images and parties. DocID and
             ' docNumber hold whatever was set before the failure.
-            Dim cl As ConversionLog = New ConversionLog With {
+            Dim conversionLogItem As ConversionLog = New ConversionLog With {
                 .DocID = DocID,
                 .DocNumber = docNumber,
                 .OriginalValue = String.Empty,
@@ -395,7 +395,7 @@ Partial Module modMain
                 .ConversionSection = GlobalMethods.ConversionSections.Marriage.ToString(),
                 .Type = GlobalMethods.EventType.Exception.ToString
             }
-            logsList.Add(cl)
+            logsList.Add(conversionLogItem)
         End Try
 
         ' Insert the remaining logs into the db

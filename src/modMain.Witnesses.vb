@@ -142,7 +142,7 @@ Partial Module modMain
             Dim cmd As New Odbc.OdbcCommand()
             cmd.Connection = conSrc
             Dim strSQL As String
-            Dim ds As New DataTable
+            Dim dt As New DataTable
             Dim logTemplate As ConversionLog
             Dim da As New Odbc.OdbcDataAdapter()
             Dim odbcDataReader As Odbc.OdbcDataReader
@@ -168,8 +168,8 @@ Partial Module modMain
             da.SelectCommand = cmd
             ' The adapter runs the query once only to count rows; the reader below runs it again
             ' to stream them.
-            da.Fill(ds)
-            count = ds.Rows.Count
+            da.Fill(dt)
+            count = dt.Rows.Count
             i = 0
             odbcDataReader = cmd.ExecuteReader
             While (odbcDataReader.Read())
@@ -188,9 +188,9 @@ Partial Module modMain
             cmd.Parameters.Clear()
             cmd.Parameters.AddWithValue("?", LicenseNo)
             da.SelectCommand = cmd
-            ds = New DataTable
-            da.Fill(ds)
-            count = ds.Rows.Count
+            dt = New DataTable
+            da.Fill(dt)
+            count = dt.Rows.Count
             i = 0
             odbcDataReader = cmd.ExecuteReader
             While (odbcDataReader.Read())
